@@ -600,7 +600,7 @@ Public Class Connect
                     With g_imgOutlines
                         .ImageSize = New System.Drawing.Size(11, 11)
                         .ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
-                        .Images.Add(System.Drawing.Image.FromFile(getAddinPath() & "\img\OutlinePlus.gif", True))
+                        .Images.Add(System.Drawing.Image.FromFile(getAddinPath() & "/img/OutlinePlus.gif", True))
                     End With
 
                     section = "Options/Trace"

@@ -1471,6 +1471,19 @@ Module Main
         TOKEN_PROCEDURE_HEADER = 41
         TOKEN_TABLE_OF_CONTENTS = 42
         TOKEN_EOL = 43
+        TOKEN_EOS = 44
+        TOKEN_TAGTEXT = 45
+        TOKEN_ATTRIBUTE = 46
+        TOKEN_QUOTETEXT = 47
+        TOKEN_TAGNAME = 48
+        TOKEN_TAGCOMMENT = 49
+        TOKEN_QUOTE = 50
+        TOKEN_ALPHA = 51
+        TOKEN_SCRIPT = 52
+        TOKEN_TAGENDOPEN = 53
+        TOKEN_LEFTBRACKET = 54
+        TOKEN_RIGHTBRACKET = 55
+        TOKEN_TAGCLOSE = 56
     End Enum
 
     Public Structure clsFontsFor

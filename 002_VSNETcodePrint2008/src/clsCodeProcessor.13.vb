@@ -575,7 +575,7 @@ Partial Friend Class clsCodeProcessor
 
         m_CurrentPrintPreviewControl = Nothing
         m_fProgress = Nothing
-        m_fProgress = Nothing
+        m_fPreview = Nothing
         m_Members.Clear()
         m_PrintDocument = Nothing
         m_RenderCanvas = Nothing

@@ -17,10 +17,6 @@ Partial Friend Class clsCodeProcessor
 
     'Local variables
 
-    Private Property m_fPreview As frmPreview
-
-    Private Property m_fProgress As frmProgress
-
 
     Private Sub CheckRegistration_RegisteredUser(ByRef User As String) Handles CheckRegistration.RegisteredUser
         ' The user name is kept from the registration event for later use by this class.
@@ -97,13 +93,13 @@ Partial Friend Class clsCodeProcessor
             sTemp = "M"
 
             ' Divider settings are indexed by the numeric value of the enDividers member.
-            iThickness = g_objOptions.Dividers.Item(CInt(DividerFor)).Line.Thickness
+            iThickness = g_objOptions.Dividers(CInt(DividerFor)).Line.Thickness
 
             ' Outside colour mode every divider is drawn black, whatever colour is configured.
             If Not g_objOptions.Printer.ColorMode Then
                 lColor = Color.Black
             Else
-                lColor = g_objOptions.Dividers.Item(CInt(DividerFor)).Line.Color
+                lColor = g_objOptions.Dividers(CInt(DividerFor)).Line.Color
             End If
 
             With m_RenderSourceCode

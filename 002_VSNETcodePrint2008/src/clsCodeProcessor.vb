@@ -78,11 +78,6 @@ Partial Friend Class clsCodeProcessor
 		m_RegisteredVersion = Version
 	End Sub
 
-	Private Sub m_fPreview_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles m_fPreview.FormClosed
-		'UPGRADE_NOTE: Object m_fPreview may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
-		m_fPreview = Nothing
-	End Sub
-
 	Private Sub m_PrintDocument_LongOperation(ByVal sender As Object, ByVal e As C1.C1Preview.LongOperationEventArgs) Handles m_PrintDocument.LongOperation
 
 		If m_fProgress Is Nothing Then

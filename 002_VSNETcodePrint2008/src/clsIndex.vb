@@ -166,8 +166,8 @@ Public Class clsIndex
                 S = CChar(DictionaryEntry1.Key)
 
                 List = CType(m_IndexList.Item(S), SortedList)
-                For Each Index In List
-                    DictionaryEntry2 = CType(Index, DictionaryEntry)
+                For Each Index2 As Object In List
+                    DictionaryEntry2 = CType(Index2, DictionaryEntry)
                     ArrayValue = CType(DictionaryEntry2.Value, ArrayList)
                     IndexEntry = New C1.C1Preview.IndexEntry(DictionaryEntry2.Key.ToString)
                     objIndex.Entries.Add(IndexEntry)

@@ -151,7 +151,7 @@ Partial Public Class frmOptions
             ' Requires lstFontFor to be filled before this runs. An empty list makes Item(0)
             ' throw, and the rest of the loading is skipped and passed to ShowError.
             objText = CType(lstFontFor.Items.Item(0), clsMultipleValues)
-            ShowFontsFor(CType(objText.getID, enSupportedLanguages), True)
+            ShowFontsFor(objText.getID, True)
 
             ' The check box shows the inverse of ColorMode, so checked means color printing is
             ' off.

@@ -1,0 +1,19 @@
+Namespace Global.ctrlDecimal
+
+    ''' <summary>
+    ''' The decimal entry box of the Options form (margins, line-number step): a NumericUpDown whose
+    ''' ValueChanged event hands over the new value. It is raised for programmatic changes as well.
+    ''' </summary>
+    Public Class ctrlDecimal
+        Inherits NumericUpDown
+
+        Public Shadows Event ValueChanged(ByVal value As Decimal)
+
+        Protected Overrides Sub OnValueChanged(ByVal e As EventArgs)
+            MyBase.OnValueChanged(e)
+            RaiseEvent ValueChanged(Value)
+        End Sub
+
+    End Class
+
+End Namespace
