@@ -18,7 +18,7 @@ Namespace VSHost
                 If (a = "/command" OrElse a = "/edit" OrElse a = "/select") AndAlso i + 1 < args.Length Then
                     i += 1
                     If a = "/command" Then command = args(i) Else If a = "/edit" Then edit = args(i) Else sel = args(i)
-                ElseIf sln Is Nothing AndAlso Not a.StartsWith("/") Then
+                ElseIf sln Is Nothing Then
                     sln = args(i)
                 Else
                     Throw New ArgumentException("Usage: " & Usage)

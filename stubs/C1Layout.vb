@@ -177,7 +177,7 @@ Namespace C1.C1Preview
         End Sub
 
         ''' <summary>The text of a page as rows (items on one height joined, a space where there is a gap).</summary>
-        Friend Function PageText(index As Integer) As List(Of String)
+        Public Function PageText(index As Integer) As List(Of String)
             Dim items As List(Of LItem) = Pages.Items(index).Items.FindAll(Function(it) Not String.IsNullOrEmpty(it.Text))
             items.Sort(Function(a, b) If(Math.Abs(a.Y - b.Y) > 1, a.Y.CompareTo(b.Y), a.X.CompareTo(b.X)))
             Dim rows As New List(Of String), sb As New System.Text.StringBuilder

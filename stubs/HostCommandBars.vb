@@ -51,7 +51,7 @@ Namespace VSHost
     Public Class CommandBarSet
         Implements Microsoft.VisualStudio.CommandBars.CommandBars
         Public ReadOnly MenuStrip As New MenuStrip
-        Public ReadOnly ToolPanel As New ToolStripPanel With {.Dock = DockStyle.Top}
+        Public ReadOnly ToolPanel As New Panel With {.Dock = DockStyle.Top, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
         Private ReadOnly m_Bars As New List(Of Bar)
 
         Public Sub New()
@@ -68,8 +68,9 @@ Namespace VSHost
         End Property
 
         Public Function Add(Optional Name As Object = Nothing, Optional Position As Object = Nothing, Optional MenuBar As Object = Nothing, Optional Temporary As Object = Nothing) As Microsoft.VisualStudio.CommandBars.CommandBar Implements Microsoft.VisualStudio.CommandBars.CommandBars.Add
-            Dim strip As New ToolStrip With {.Text = CStr(Name)}
-            ToolPanel.Join(strip, ToolPanel.Rows.Length)
+            Dim strip As New ToolStrip With {.Text = CStr(Name), .Dock = DockStyle.Top}
+            ToolPanel.Controls.Add(strip)
+            strip.BringToFront()
             Dim b As New Bar(strip, Me) With {.Name = CStr(Name)}
             If TypeOf Position Is Integer OrElse TypeOf Position Is Microsoft.VisualStudio.CommandBars.MsoBarPosition Then b.Position = CType(Position, Microsoft.VisualStudio.CommandBars.MsoBarPosition)
             m_Bars.Add(b)

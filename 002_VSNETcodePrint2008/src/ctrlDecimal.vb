@@ -2,7 +2,8 @@ Namespace Global.ctrlDecimal
 
     ''' <summary>
     ''' The decimal entry box of the Options form (margins, line-number step): a NumericUpDown whose
-    ''' ValueChanged event hands over the new value. It is raised for programmatic changes as well.
+    ''' ValueChanged event hands over the new value. It is raised once the box is on screen (has its
+    ''' handle), so the values the designer code sets while the form is built raise nothing.
     ''' </summary>
     Public Class ctrlDecimal
         Inherits NumericUpDown
@@ -11,7 +12,7 @@ Namespace Global.ctrlDecimal
 
         Protected Overrides Sub OnValueChanged(ByVal e As EventArgs)
             MyBase.OnValueChanged(e)
-            RaiseEvent ValueChanged(Value)
+            If IsHandleCreated Then RaiseEvent ValueChanged(Value)
         End Sub
 
     End Class
