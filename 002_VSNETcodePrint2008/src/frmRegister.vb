@@ -8,8 +8,8 @@ Friend Class frmRegister
     Private txtUserName As TextBox
     Private txtRegistrationCode As TextBox
     Private txtUpgradeCode As TextBox
-    Private WithEvents cmdOK As New Button With {.Text = "OK", .Location = New Point(276, 112), .Width = 75}
-    Private cmdCancel As New Button With {.Text = "Cancel", .Location = New Point(357, 112), .Width = 75, .DialogResult = DialogResult.Cancel}
+    Private WithEvents cmdOK As New Button With {.Text = "OK", .Location = New Point(296, 112), .Width = 75}
+    Private cmdCancel As New Button With {.Text = "Cancel", .Location = New Point(377, 112), .Width = 75, .DialogResult = DialogResult.Cancel}
 
     Public Sub New()
         With g_objOptions.Registration
@@ -19,7 +19,7 @@ Friend Class frmRegister
         End With
         Controls.AddRange(New Control() {cmdOK, cmdCancel})
         Text = "Register"
-        ClientSize = New Size(444, 148)
+        ClientSize = New Size(464, 148)
         FormBorderStyle = FormBorderStyle.FixedDialog
         MaximizeBox = False
         MinimizeBox = False
@@ -29,7 +29,7 @@ Friend Class frmRegister
     End Sub
 
     Private Function AddField(ByVal Caption As String, ByVal Value As String, ByVal Top As Integer) As TextBox
-        Dim txt As New TextBox With {.Text = Value, .Location = New Point(172, Top), .Width = 260}
+        Dim txt As New TextBox With {.Text = Value, .Location = New Point(192, Top), .Width = 260}
         Controls.Add(New Label With {.Text = Caption, .Location = New Point(12, Top + 3), .AutoSize = True})
         Controls.Add(txt)
         Return txt
