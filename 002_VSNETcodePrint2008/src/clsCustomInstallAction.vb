@@ -177,6 +177,7 @@ Public Class clsCustomInstallAction
 
         Catch ex As Exception
             ShowError(ex, g_objTrace.Context)
+            Throw
         End Try
     End Sub
 
@@ -191,7 +192,7 @@ Public Class clsCustomInstallAction
             Dim FileName As String
 
 
-            FileName = savedState.Item(STATE_SAVER_KEY_VS2005ADDIN_FILE_NAME).ToString()
+            FileName = CStr(savedState.Item(STATE_SAVER_KEY_VS2005ADDIN_FILE_NAME))
             If (System.IO.File.Exists(FileName)) Then
                 Try
                     ' File.Delete throws on a read-only file, so the attributes are reset to
@@ -202,7 +203,7 @@ Public Class clsCustomInstallAction
                 End Try
             End If
 
-            FileName = savedState.Item(STATE_SAVER_KEY_VS2008ADDIN_FILE_NAME).ToString()
+            FileName = CStr(savedState.Item(STATE_SAVER_KEY_VS2008ADDIN_FILE_NAME))
             If (System.IO.File.Exists(FileName)) Then
                 Try
                     System.IO.File.SetAttributes(FileName, IO.FileAttributes.Normal)
