@@ -802,13 +802,12 @@ Partial Friend Class clsCodeProcessor
 
             xlUIHierarchy = CType(g_objDTE.Windows.Item("{3AE79031-E1BC-11D0-8F78-00A0C9110057}").Object, UIHierarchy)
 
-            ' Only Project selections count here. Selected project items are ignored, unlike in
-            ' getCurrentProject.
+            ' A selected project item stands for its containing project.
             For Each xlItem In CType(xlUIHierarchy.SelectedItems, System.Array)
                 If TypeOf xlItem.Object Is Project Then
                     xlProject = CType(xlItem.Object, Project)
-                ElseIf TypeOf xlItem.Object Is Project Then
-                    xlProject = CType(xlItem.Object, Project)
+                ElseIf TypeOf xlItem.Object Is ProjectItem Then
+                    xlProject = CType(xlItem.Object, ProjectItem).ContainingProject
                 End If
             Next
 
