@@ -41,6 +41,15 @@ Public Class Session
         End Using
     End Sub
 
+    ''' <summary>Runs a click in an open window; modal windows met on the way are answered as in Exec.</summary>
+    Public Sub Click(action As Action)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub() AnswerModal()
+            timer.Start()
+            action()
+        End Using
+    End Sub
+
     Private Sub AnswerModal()
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Modal Then Continue For

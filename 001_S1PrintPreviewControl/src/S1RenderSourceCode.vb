@@ -653,6 +653,7 @@ Public Class S1RenderSourceCode
             If Me.m_CurrentTextTable Is Nothing Then
                 Me.m_CurrentTextTable = Me.PrepareTextTable(False)
                 Me.PreparetNextLine()
+                Me.MergeTextColumns()
             Else
                 'Merge the rest of the columns in the line if necessary
                 Me.MergeTextColumns()

@@ -974,8 +974,8 @@ Partial Friend Class clsCodeProcessor
                                     OutputProject(g_CurrentProject)
 
                                     ' The per-project index is only built when the index option is
-                                    ' set to the end of each project. The project's full name is
-                                    ' used as the key.
+                                    ' set to the end of each project. The key is the project's name, as
+                                    ' in OutputProject, so the index it already added is not repeated.
                                     If (g_objOptions.General.PrintProcedureIndex = enPrintProcedureIndex.pxa_END_OF_PROJECT) Then
 
                                         'Set up the page for the PROJECT
@@ -993,7 +993,7 @@ Partial Friend Class clsCodeProcessor
                                                 .PagesBeforeThisIndex = 0
                                                 .ThisIndexPageCount = 0
                                                 .Name = "Project : " & g_CurrentProject.Name
-                                                .Key = g_CurrentProject.FullName
+                                                .Key = g_CurrentProject.Name
                                             End With
 
                                             If m_IndexTable.Contains(clsIndex.Key) Then
@@ -1142,6 +1142,8 @@ Partial Friend Class clsCodeProcessor
                                     'Set up the PROJECT ITEM rendering
                                     m_RenderSourceCode = New S1PrintPreviewControl.S1RenderSourceCode(m_RenderCanvas, m_PrintDocument)
 
+                                    g_CurrentProjectItem = If(TypeOf NodeTag.Item Is ProjectItem, CType(NodeTag.Item, ProjectItem), CType(NodeTag.Item, CodeElement).ProjectItem)
+                                    g_CurrentProject = g_CurrentProjectItem.ContainingProject
 
                                     'Set tabsize based upon language
                                     If isVBProject(g_CurrentProject) Then
@@ -1220,6 +1222,8 @@ Partial Friend Class clsCodeProcessor
 
                                             End If
                                         End If
+                                        m_RenderSourceCode.Flush()
+                                        m_PrintDocument.Body.Children.Add(m_RenderCanvas)
 
                                     Else
                                         'Is a Member within a ProjectItem
@@ -1314,6 +1318,7 @@ Partial Friend Class clsCodeProcessor
                                        CodeElement.Kind = vsCMElement.vsCMElementClass Then
 
                                         CodeElement = NodeTag.Item
+                                        LineCount = -1
 
                                         Select Case CodeElement.Kind
 
@@ -1361,6 +1366,7 @@ Partial Friend Class clsCodeProcessor
                                                 g_CurrentProjectItem = CodeElement.ProjectItem
                                                 g_CurrentProject = g_CurrentProjectItem.ContainingProject
                                                 g_CurrentSolution = g_CurrentProject.DTE.Solution
+                                                SetPageHeaderFooter(m_RenderCanvas, GetHeaderText(), GetFooterText(), 0, False, True)
 
                                                 Dim lngLines As Integer = 0
                                                 lngLineCount = 0

@@ -264,7 +264,7 @@ Public Class frmSolutionLoader
                     'Load modules
                     objBaseClass = thisCodeElement
                     'we want to print this node and all its children from all files. 
-                    objChildNode = parentNode.Nodes.Add(objBaseClass.Name & ")")
+                    objChildNode = parentNode.Nodes.Add(objBaseClass.Name)
                     objChildNode.ForeColor = Color.Blue
                     txtMessage.Text = " Loading " & objBaseClass.Name
                     DoEvents()
@@ -289,7 +289,7 @@ Public Class frmSolutionLoader
                     'Load structures
                     objStruct = thisCodeElement
                     'we want to print this node and all its children from all files. 
-                    objChildNode = parentNode.Nodes.Add(objStruct.Name & ")")
+                    objChildNode = parentNode.Nodes.Add(objStruct.Name)
                     txtMessage.Text = " Loading " & objStruct.Name
                     DoEvents()
                     With tagNode
@@ -779,7 +779,7 @@ Here:
                             intStartLineNumber = intStartLineNumber + 1
                             intFirstMemberLineNumber = intFirstMemberLineNumber - 1
                             If (intFirstMemberLineNumber <> intStartLineNumber) Then
-                                If (TypeOf (ParentNode.Tag) Is CodeClass) Or (TypeOf (ParentNode.Tag) Is CodeNamespace) Then
+                                If (TypeOf (CType(ParentNode.Tag, NodeTag).Item) Is CodeClass) Or (TypeOf (CType(ParentNode.Tag, NodeTag).Item) Is CodeNamespace) Then
                                     objChildNode = ParentNode.Nodes.Add("[Class/Module Declarations]")
                                     objChildNode.Tag = CodeElement
                                     tagNode.Name = CodeElement.Name
