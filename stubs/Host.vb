@@ -223,6 +223,7 @@ Namespace Global.EnvDTE
     End Interface
     Public Interface TextSelection
         ReadOnly Property ActivePoint As VirtualPoint
+        ReadOnly Property TopPoint As VirtualPoint
         Property Text As String                     ' only read
     End Interface
     Public Interface FileCodeModel

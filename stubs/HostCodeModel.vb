@@ -94,7 +94,7 @@ Namespace VSHost
         End Property
     End Class
 
-    ''' <summary>Whole lines FirstLine..LastLine selected; the caret (ActivePoint) is on FirstLine. LastLine below FirstLine: nothing selected.</summary>
+    ''' <summary>Whole lines FirstLine..LastLine selected; the caret (ActivePoint) and TopPoint are on FirstLine. LastLine below FirstLine: nothing selected.</summary>
     Public Class Selection
         Implements EnvDTE.TextSelection
         Public ReadOnly Buf As TextBuf
@@ -108,7 +108,7 @@ Namespace VSHost
             If lastLine >= firstLine Then buf.GetLines(firstLine, lastLine + 1) ' throws for lines outside the document
         End Sub
 
-        Public ReadOnly Property ActivePoint As EnvDTE.VirtualPoint Implements EnvDTE.TextSelection.ActivePoint
+        Public ReadOnly Property ActivePoint As EnvDTE.VirtualPoint Implements EnvDTE.TextSelection.ActivePoint, EnvDTE.TextSelection.TopPoint
             Get
                 Return New Pt(Buf, FirstLine)
             End Get

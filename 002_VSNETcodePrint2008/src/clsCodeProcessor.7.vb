@@ -80,10 +80,10 @@ Partial Friend Class clsCodeProcessor
                 ' are always evaluated because Or does not short-circuit.
                 If l_trimmedLine.StartsWith("'") Or m_bFirstFunctionComment = True And l_trimmedLine = "" Then
 
-                    ' Each buffered entry joins the line number, member kind, style and text with
+                    ' Each buffered entry joins the line number, member kind, language and text with
                     ' vbCr. The text comes last, so a reader that splits on vbCr finds it in the
                     ' fourth field.
-                    m_Comments.Add(CStr(CurrentLineNumber) + vbCr + CStr(MemberKind) + vbCr + CStr(enSTYLES.COMMENT) + vbCr + l_codeLine)
+                    m_Comments.Add(CStr(CurrentLineNumber) + vbCr + CStr(MemberKind) + vbCr + CStr(enSupportedLanguages.BASIC) + vbCr + l_codeLine)
 
                     m_bFirstFunctionComment = True
 

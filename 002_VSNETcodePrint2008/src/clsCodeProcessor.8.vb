@@ -574,6 +574,7 @@ Partial Friend Class clsCodeProcessor
                 End Try
                 If objCodeElement Is Nothing Then
                     MsgBox("Unable to determine current Namespace after formatting source code. " & vbCrLf & vbCrLf & "Please make sure that the cursor is not on a comment line and try again", MsgBoxStyle.Exclamation)
+                    OutputCurrentNamespace = True
                     Exit Function
                 End If
 

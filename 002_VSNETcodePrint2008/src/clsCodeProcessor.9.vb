@@ -111,11 +111,11 @@ Partial Friend Class clsCodeProcessor
                         ' CurrentScriptingLanguage is never changed in this method, so the branch
                         ' is chosen by project type alone and the first matching type wins.
                         If isVBProject(g_CurrentProject) Or CurrentScriptingLanguage = enSupportedLanguages.BASIC Then
-                            Me.OutputStatementBasic(i, sLine, Nothing, sLine, False, False, False)
+                            Me.OutputStatementBasic(objSelection.TopPoint.Line + i, sLine, Nothing, sLine, False, False, False)
                         ElseIf isCSharpProject(g_CurrentProject) Or CurrentScriptingLanguage = enSupportedLanguages.CSHARP Then
-                            Me.OutputStatementSharp(enSupportedLanguages.CSHARP, i, sLine, Nothing, sLine, bContextInScript, bStatementState, False, False)
+                            Me.OutputStatementSharp(enSupportedLanguages.CSHARP, objSelection.TopPoint.Line + i, sLine, Nothing, sLine, bContextInScript, bStatementState, False, False)
                         ElseIf isJSharpProject(g_CurrentProject) Or CurrentScriptingLanguage = enSupportedLanguages.JSHARP Then
-                            Me.OutputStatementSharp(enSupportedLanguages.JSHARP, i, sLine, Nothing, sLine, bContextInScript, bStatementState, False, False)
+                            Me.OutputStatementSharp(enSupportedLanguages.JSHARP, objSelection.TopPoint.Line + i, sLine, Nothing, sLine, bContextInScript, bStatementState, False, False)
                         ElseIf isASPProject(g_CurrentProject) Or CurrentScriptingLanguage = enSupportedLanguages.JSHARP Then
                             ' status and CodeBehindFile are passed ByRef and carry parser state
                             ' from one line to the next, so the same variables must be reused for
@@ -128,6 +128,7 @@ Partial Friend Class clsCodeProcessor
 
                     ' Pending text is flushed before the canvas is added to the body, so the last
                     ' line is included.
+                    FlushBufferedComments()
                     m_RenderSourceCode.Flush()
                     m_PrintDocument.Body.Children.Add(m_RenderCanvas)
 
