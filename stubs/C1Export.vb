@@ -28,9 +28,11 @@ Namespace C1.C1Preview
                 If pgs IsNot Nothing Then pd.DefaultPageSettings = pgs
                 AddHandler pd.QueryPageSettings, Sub(s, e) e.PageSettings.Landscape = doc.Pages.Items(i - 1).Landscape
                 AddHandler pd.PrintPage, Sub(s, e)
+                                             Dim g As Drawing2D.GraphicsState = e.Graphics.Save()
                                              e.Graphics.PageUnit = GraphicsUnit.Point
                                              e.Graphics.ScaleTransform(0.05F, 0.05F)
                                              doc.DrawPage(e.Graphics, i - 1)
+                                             e.Graphics.Restore(g)
                                              i += 1
                                              e.HasMorePages = i <= last
                                          End Sub

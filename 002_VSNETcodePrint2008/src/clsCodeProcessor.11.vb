@@ -1495,7 +1495,11 @@ Partial Friend Class clsCodeProcessor
 
                         g_CurrentPrintingMode = enPrinting.PRINTING_TOC
 
+                        ' The contents walk sets g_CurrentProject to every project of the solution in turn;
+                        ' the last project output is kept for the title, document info and nag screen.
+                        Dim objLastProject As EnvDTE.Project = g_CurrentProject
                         m_objTOC.Render(m_PrintDocument, m_TocCanvas, m_fPreview)
+                        g_CurrentProject = objLastProject
 
                     Else
                         ' Removing the canvas leaves the coversheet followed directly by the
@@ -1671,8 +1675,8 @@ Partial Friend Class clsCodeProcessor
                 Else
                     'Preview
                     m_fPreview.Show()
-                    ' The preview window title uses the name of the last current project.
-                    m_fPreview.Text = g_CurrentProject.Name & " - Preview using VSNETcodePrint"
+                    ' The preview window title uses the name of the last current project, if any was output.
+                    If g_CurrentProject IsNot Nothing Then m_fPreview.Text = g_CurrentProject.Name & " - Preview using VSNETcodePrint"
                     m_CurrentPrintPreviewControl.ShowDocument()
                 End If
 

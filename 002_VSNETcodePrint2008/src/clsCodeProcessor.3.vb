@@ -548,6 +548,8 @@ Partial Friend Class clsCodeProcessor
                     g_objTrace.LogTrace("Output Project: " & Project.FullName)
                 End If
 
+                ' A per-project index starts empty, so it lists this project's names only.
+                If g_objOptions.General.PrintProcedureIndex = enPrintProcedureIndex.pxa_END_OF_PROJECT Then m_objIndex.Clear()
                 OutputProjectItems(Project, Project.ProjectItems)
 
                 '   Update the progress meter

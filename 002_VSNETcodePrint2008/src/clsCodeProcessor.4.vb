@@ -507,12 +507,6 @@ Partial Friend Class clsCodeProcessor
                     End If
 
 
-                    If Not g_fCancelPrinting Then
-                        If ProjectItem.ProjectItems IsNot Nothing Then
-                            Dim nItem As Integer = 1
-                            OutputProjectItems(ProjectItem.ContainingProject, ProjectItem.ProjectItems)
-                        End If
-                    End If
 
                 Catch ex As Exception
                     ShowError(ex, ProjectName)
