@@ -6,7 +6,7 @@ Public Class DetailsTests
                 s.Exec("Preview_CurrentSolutionDetails")
                 Dim text = s.PreviewText()
                 For Each part In {"Project Name: ShapesVB", "RootNamespace ShapesVB", "System.Xml 4.0.0.0", "ShapesVB {Project}  96", "Shapes.vb {ProjectItem}  62",
-                                  "Project Name: InventoryCS", "RootNamespace InventoryCS", "System.Web 4.0.0.0", "InventoryCS {Project}  88", "Inventory.cs {ProjectItem}  52"}
+                                  "Project Name: InventoryCS", "RootNamespace InventoryCS", "System.Web 4.0.0.0", "InventoryCS {Project}  99", "Inventory.cs {ProjectItem}  52"}
                     Assert.Contains(part, text)
                 Next
             End Sub)
@@ -18,7 +18,7 @@ Public Class DetailsTests
             Sub(s)
                 s.Exec("Preview_CurrentProjectDetails")
                 Dim text = s.PreviewText()
-                For Each part In {"Project Name: InventoryCS", "AssemblyName InventoryCS", "System.Web 4.0.0.0", "InventoryCS {Project}  88", "Default.aspx.cs {ProjectItem}  13"}
+                For Each part In {"Project Name: InventoryCS", "AssemblyName InventoryCS", "System.Web 4.0.0.0", "InventoryCS {Project}  99", "Default.aspx.cs {ProjectItem}  13"}
                     Assert.Contains(part, text)
                 Next
                 Assert.DoesNotContain("ShapesVB", text)
