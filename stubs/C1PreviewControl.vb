@@ -101,12 +101,14 @@ Namespace C1.Win.C1Preview
 
         ''' <summary>Page pixels (at DpiX/DpiY, unzoomed) to client pixels.</summary>
         Public Function DocumentToClient(pageIndex As Integer, r As RectangleF) As RectangleF
+            If pageIndex >= m_Tops.Count Then Return RectangleF.Empty
             Dim pr As RectangleF = PageRect(pageIndex), z As Single = CSng(ZoomFactor)
             Return New RectangleF(pr.X + r.X * z, pr.Y + r.Y * z, r.Width * z, r.Height * z)
         End Function
 
-        Friend Sub ShowPage(i As Integer)
-            If i < m_Tops.Count Then AutoScrollPosition = New Point(-AutoScrollPosition.X, m_Tops(i) - Gap)
+        ''' <summary>Scrolls to page i, Top twips below its upper edge.</summary>
+        Friend Sub ShowPage(i As Integer, top As Double)
+            If i < m_Tops.Count Then AutoScrollPosition = New Point(-AutoScrollPosition.X, m_Tops(i) - Gap + CInt(top * DpiY / 1440 * ZoomFactor))
         End Sub
 
         Protected Overrides Sub OnResize(e As EventArgs)
@@ -296,7 +298,7 @@ Namespace C1.Win.C1Preview
 
         Private Sub OutlineSelected(sender As Object, e As TreeViewEventArgs)
             Dim n As C1.C1Preview.OutlineNode = TryCast(e.Node.Tag, C1.C1Preview.OutlineNode)
-            If n IsNot Nothing AndAlso n.Location IsNot Nothing AndAlso n.Location.Fragments.Count > 0 Then m_Pane.ShowPage(n.Location.Fragments(0).PageIndex)
+            If n IsNot Nothing AndAlso n.Location IsNot Nothing AndAlso n.Location.Fragments.Count > 0 Then m_Pane.ShowPage(n.Location.Fragments(0).PageIndex, n.Location.Fragments(0).Twips.Y)
         End Sub
 
         Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
