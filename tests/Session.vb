@@ -41,6 +41,15 @@ Public Class Session
         End Using
     End Sub
 
+    ''' <summary>Clicks a tool strip item (a bar's button, a window's tool button); modal windows are met as in Exec.</summary>
+    Public Sub Click(item As ToolStripItem)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub() AnswerModal()
+            timer.Start()
+            item.PerformClick()
+        End Using
+    End Sub
+
     Private Sub AnswerModal()
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Modal Then Continue For
