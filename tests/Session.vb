@@ -34,11 +34,7 @@ Public Class Session
 
     ''' <summary>Runs a command as a click would; modal windows met on the way are read and closed.</summary>
     Public Sub Exec(command As String)
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub() AnswerModal()
-            timer.Start()
-            Dte.ExecuteCommand(If(command.Contains("."), command, Prefix & command))
-        End Using
+        Click(Sub() Dte.ExecuteCommand(If(command.Contains("."), command, Prefix & command)))
     End Sub
 
     ''' <summary>Runs a click in an open window; modal windows met on the way are answered as in Exec.</summary>
