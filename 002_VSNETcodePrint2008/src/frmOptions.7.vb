@@ -19,9 +19,6 @@ Partial Public Class frmOptions
         AddOptionNodes("Source Code", tbMain_Basic_Indenting, tbMain_CSharp_Indenting, tbMain_JSharp_Indenting, tbMain_HTML_Indenting, tbMain_XML_Indenting, tbMain_CSS_Indenting)
         AddOptionNodes("", tbMain_Bitmaps, tbMain_Coversheet, tbMain_Watermark, tbMain_Misc, tbMain_ExcludeFiles)
 
-        For Each Key As String In g_objOptions.Fonts.Keys
-            m_FontKeys.Add(Key)
-        Next
         lstDividerFor.Items.Add(New clsMultipleValues("Procedures", CStr(CInt(enDividers.PROCEDURES))))
         lstDividerFor.Items.Add(New clsMultipleValues("Classes and Modules", CStr(CInt(enDividers.CLASS_MODULES))))
         lstDividerFor.Items.Add(New clsMultipleValues("Namespaces", CStr(CInt(enDividers.NAMESPACES))))
@@ -80,6 +77,17 @@ Partial Public Class frmOptions
         Next
         AddHandler lstFontFor.SelectedIndexChanged, Sub() If lstFontFor.SelectedItem IsNot Nothing Then ShowFontsFor(CType(lstFontFor.SelectedItem, clsMultipleValues).getID, False)
         AddHandler lstDividerFor.SelectedIndexChanged, Sub() If lstDividerFor.SelectedItem IsNot Nothing Then ShowDividerFor(CType(CType(lstDividerFor.SelectedItem, clsMultipleValues).getID, enDividers))
+
+        ' The editor's indent and tab sizes (ShowOptions shows only the indent styles).
+        Dim SizeBoxes() As NumericUpDown = {txtBasicIndentSize, txtBasicTabSize, txtCSharpIndentSize, txtCSharpTabSize, txtJSharpIndentSize, txtJSharpTabSize, _
+            txtHTMLIndentSize, txtHTMLTabSize, txtXMLIndentSize, txtXMLTabSize, txtCSSIndentSize, txtCSSTabSize}
+        With g_objOptions
+            Dim Sizes() As Integer = {.BasicIndentSize, .BasicTabSize, .CSharpIndentSize, .CSharpTabSize, .JSharpIndentSize, .JSharpTabSize, _
+                .HTMLIndentSize, .HTMLTabSize, .XMLIndentSize, .XMLTabSize, .CSSIndentSize, .CSSTabSize}
+            For i = 0 To SizeBoxes.Length - 1
+                SizeBoxes(i).Value = Sizes(i)
+            Next
+        End With
 
         lstDividerFor.SelectedIndex = 0
         chkHideASPNETFontItems.Checked = g_objOptions.General.HideASPNETFontItems
