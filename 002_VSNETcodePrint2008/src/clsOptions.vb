@@ -1021,7 +1021,8 @@ Friend Class clsOptions
                     g_objTrace.LogTrace(String.Format("Copy file '{0}' into Isolated storage", currentOptionsFileName))
                     isoSupport.CopyFile(getOptionsFilenameInInstalledPath())
                 End If
-                g_xmlOptions = isoSupport.ReadOptions(currentOptionsFileName)
+                ' Reset Defaults (False) has already put the default file into g_xmlOptions.
+                If RestoreRegistration Then g_xmlOptions = isoSupport.ReadOptions(currentOptionsFileName)
 
                 ' the registration values are kept out of the trace
                 Dim xmlTrace As XmlDocument = CType(g_xmlOptions.CloneNode(True), XmlDocument)
@@ -1654,7 +1655,7 @@ Friend Class clsOptions
 
     Friend Property CSSIndentStyle() As EnvDTE.vsIndentStyle
         Get
-            If (g_InstalledLanguages.JSharp) Then
+            If (g_InstalledLanguages.HTML) Then
                 Return CType(_CSSIndentStyle, EnvDTE.vsIndentStyle)
             Else
                 Return EnvDTE.vsIndentStyle.vsIndentStyleSmart

@@ -254,7 +254,7 @@ Partial Public Class frmOptions
                     ' changes these positions. HTML and CSS make no call here.
                     g_objCodeProcessor.SetFakeMembersForOptionsPreview(New Integer() {20})
                 ElseIf Lang = enSupportedLanguages.CSHARP Then
-                    s.IndentSize = g_objOptions.CSSIndentSize
+                    s.IndentSize = g_objOptions.CSharpIndentSize
                     g_objCodeProcessor.SetFakeMembersForOptionsPreview(New Integer() {9, 15})
                 ElseIf Lang = enSupportedLanguages.JSHARP Then
                     s.IndentSize = g_objOptions.JSharpIndentSize
