@@ -714,7 +714,7 @@ Public Class S1RenderSourceCode
 
             'Get the cells of the line for processing ahead
             Me.m_renderLineNumberCell = Me.m_CurrentTextTable.Cells(Me._currentLineNo, 0)
-            Me.m_renderOutlineMarkerCell = Me.m_CurrentTextTable.Cells(Me._currentLineNo, 1)
+            Me.m_renderOutlineMarkerCell = Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.m_OutlineMarkerColIdx)
             Me.m_LineContinuationCell = Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.TableColCount - 1)
             Me.m_CurrentTextTable.Rows.Item(Me._currentLineNo).Style.TextAlignVert = AlignVertEnum.Top
             Me.m_CurrentTextParagraph = New RenderParagraph()
@@ -759,24 +759,24 @@ Public Class S1RenderSourceCode
 
             Select Case Me._CurrentLineConnectionType
                 Case BasPrintPreviewMain.LineConnectionType.OpenClose
-                    Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.CurrentIndentLevel + 2).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.OpenClose)
+                    Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.CurrentIndentLevel + Me.m_ConnectingLineColIdx).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.OpenClose)
                     nextText &= "1"
                 Case BasPrintPreviewMain.LineConnectionType.Open
-                    Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.CurrentIndentLevel + 2).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.Open)
+                    Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.CurrentIndentLevel + Me.m_ConnectingLineColIdx).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.Open)
                     nextText &= "1"
                 Case BasPrintPreviewMain.LineConnectionType.Continuous
-                    Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.CurrentIndentLevel + 2).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.Continuous)
+                    Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.CurrentIndentLevel + Me.m_ConnectingLineColIdx).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.Continuous)
                     nextText &= "1"
                 Case BasPrintPreviewMain.LineConnectionType.Close
-                    Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.CurrentIndentLevel + 2).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.Close)
+                    Me.m_CurrentTextTable.Cells(Me._currentLineNo, Me.CurrentIndentLevel + Me.m_ConnectingLineColIdx).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.Close)
                     nextText &= My.StringResolver.GetString(85301591)
                 Case BasPrintPreviewMain.LineConnectionType.None
             End Select
 
-            ' Columns 2..level+1 get continuous trunks, and the connection-type shape goes in
-            ' column level+2.
+            ' The connecting-line column and the level-1 columns after it get continuous trunks,
+            ' and the connection-type shape goes in the column after them.
             For i = 0 To Me.CurrentIndentLevel - 1
-                Me.m_CurrentTextTable.Cells(Me._currentLineNo, i + 2).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.Continuous)
+                Me.m_CurrentTextTable.Cells(Me._currentLineNo, i + Me.m_ConnectingLineColIdx).RenderObject = Me.RenderLineConnectionTypeLine(BasPrintPreviewMain.LineConnectionType.Continuous)
             Next
 
             nextText = nextText.PadRight(Me.TableColCount, "0"c)
