@@ -11,8 +11,6 @@
 '    "Windows.Forms.*" at frmCustomSelection.vb:39,100 and clsCodeProcessor.11.vb:906.
 '  * Code* interfaces inherit CodeElement/CodeType, as in the real objects, which implement both.
 '  * vsIndentStyle.vsIndentStyleBlock is not in the real EnvDTE. The code uses it, and it must be 1.
-Option Strict On
-Option Explicit On
 
 Namespace Global.Extensibility
     Public Enum ext_ConnectMode

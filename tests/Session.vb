@@ -7,14 +7,14 @@ Public Class Session
     Public Shared ReadOnly Sample As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "sample", "Sample.sln"))
     Public ReadOnly Dialogs As New List(Of String)
     Public Dte As VSHost.Dte
-    ''' <summary>What a modal window gets answered: its type name → the button it clicks (or a text box to fill).</summary>
+    ''' <summary>Answers a modal window (returns True when it did, e.g. filled a file dialog and pressed Save); others are closed.</summary>
     Public Answer As Func(Of Form, Boolean)
 
     Public Shared Sub Run(body As Action(Of Session), ParamArray args As String())
         Dim failure As Exception = Nothing
+        Dim s As New Session
         Dim t As New Threading.Thread(
             Sub()
-                Dim s As New Session
                 Try
                     s.Dte = VSHost.Start.Load(New String() {Sample}.Concat(args).ToArray())
                     body(s)
@@ -27,8 +27,10 @@ Public Class Session
                     If s.Dte IsNot Nothing Then VSHost.Start.Disconnect(s.Dte)
                 End Try
             End Sub)
-        t.SetApartmentState(Threading.ApartmentState.STA)
-        t.Start() : t.Join()
+        t.SetApartmentState(Threading.ApartmentState.STA) : t.IsBackground = True
+        t.Start()
+        ' A window nobody answers would hold the run for ever: it fails instead, naming the windows met.
+        If Not t.Join(TimeSpan.FromMinutes(2)) Then t.Abort() : Throw New TimeoutException(String.Join(" | ", s.Dialogs))
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 

@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ' The toolbar, the preview window's own buttons, Register, Help and About, each from the start.
 Public Class ToolbarTests
     Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance
