@@ -6,7 +6,7 @@ Public Class OptionsTests
     Public Sub OkSavesOptionsThatHoldAfterTheAddinIsLoadedAgain()
         Dim boxes = {"chkPrintTOC", "chkPrintConnections", "chkPrintLineNumbers"}
         Dim shown As Boolean() = Nothing
-        KeepingOptions(
+        Session.RunKeepingOptions(
             Sub(s)
                 Options(s, Sub(f)
                                Page(f, "Connecting Lines") : Ctl(Of CheckBox)(f, "chkPrintConnections").Checked = False
@@ -14,7 +14,7 @@ Public Class OptionsTests
                                Page(f, "Misc") : Ctl(Of CheckBox)(f, "chkPrintTOC").Checked = False
                                Page(f, "Fonts") : Ctl(Of ComboBox)(f, "cboFontSize").Text = "14"
                            End Sub)
-                Dim saved = OptionsFile()
+                Dim saved = Session.OptionsFile()
                 Assert.Equal("0", saved.SelectSingleNode("Options/General/@PrintTOC").Value)
                 Assert.Equal("0", saved.SelectSingleNode("Options/General/@PrintConnections").Value)
                 Assert.Equal("0", saved.SelectSingleNode("Options/LineNumbers/@Print").Value)
@@ -29,7 +29,7 @@ Public Class OptionsTests
     <Fact>
     Public Sub ResetDefaultsLoadsTheDefaultOptions()
         Dim before As Boolean, after As Boolean
-        KeepingOptions(
+        Session.RunKeepingOptions(
             Sub(s)
                 Options(s, Sub(f) Ctl(Of CheckBox)(f, "chkPrintTOC").Checked = False)
                 Options(s, Sub(f)
@@ -41,7 +41,7 @@ Public Class OptionsTests
                             box.DialogResult = DialogResult.Yes
                             Return True
                         End Function)
-                Assert.Equal("1", OptionsFile().SelectSingleNode("Options/General/@PrintTOC").Value)
+                Assert.Equal("1", Session.OptionsFile().SelectSingleNode("Options/General/@PrintTOC").Value)
                 Assert.Contains(s.Dialogs, Function(d) d.Contains("reset ALL the options"))
             End Sub)
         Assert.False(before)
@@ -51,7 +51,7 @@ Public Class OptionsTests
     <Fact>
     Public Sub SamplePreviewFollowsAChangeInTheLanguageChosen()
         Dim pages As New HashSet(Of TabPage), shown As String = Nothing, tabs As Integer
-        KeepingOptions(
+        Session.RunKeepingOptions(
             Sub(s)
                 Options(s, Sub(f)
                                Dim tree = Ctl(Of TreeView)(f, "trwOptions"), tb = Ctl(Of TabControl)(f, "tbMain")
@@ -75,7 +75,7 @@ Public Class OptionsTests
     <Fact>
     Public Sub ChecksGiveTheirMessages()
         Dim margins As Decimal() = Nothing
-        KeepingOptions(
+        Session.RunKeepingOptions(
             Sub(s)
                 s.Dte.Properties("TextEditor", "Basic").Item("IndentStyle").Value = EnvDTE.vsIndentStyle.vsIndentStyleNone
                 s.Dte.Properties("TextEditor", "CSS").Item("IndentStyle").Value = EnvDTE.vsIndentStyle.vsIndentStyleNone
@@ -102,30 +102,6 @@ Public Class OptionsTests
     End Sub
 
     ' ---- helpers ----
-
-    ''' <summary>Runs the start and puts the user's options file back afterwards.</summary>
-    Private Shared Sub KeepingOptions(body As Action(Of Session))
-        Dim saved As Xml.XmlDocument = Nothing
-        Try
-            Session.Run(Sub(s)
-                            saved = OptionsFile()
-                            body(s)
-                        End Sub)
-        Finally
-            If saved IsNot Nothing Then OptionsFile(saved)
-        End Try
-    End Sub
-
-    ''' <summary>Reads (no Doc) or writes the add-in's options file through its own isolated-storage class.</summary>
-    Private Shared Function OptionsFile(Optional doc As Xml.XmlDocument = Nothing) As Xml.XmlDocument
-        Const F = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static
-        Dim name = CStr(GetType(VSNETcodePrint2008.Connect).Assembly.GetType("VSNETcodePrint2008.Main").GetMethod("getOptionsFileNameInIsolatedStorage", F).Invoke(Nothing, Nothing))
-        Dim store As New VSNETcodePrint2008.clsIsolatedStorageSupport
-        store.GetType().GetMethod("Initialse", F).Invoke(store, {Path.GetDirectoryName(name)})
-        If doc Is Nothing Then Return DirectCast(store.GetType().GetMethod("ReadOptions", F).Invoke(store, {name}), Xml.XmlDocument)
-        store.GetType().GetMethod("SaveOptions", F).Invoke(store, {doc, Path.GetFileName(name)})
-        Return doc
-    End Function
 
     ''' <summary>Unloads the add-in and loads it again in the same host.</summary>
     Private Shared Sub Reconnect(s As Session)

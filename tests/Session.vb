@@ -72,4 +72,27 @@ Public Class Session
         Dim doc = AllControls(preview).OfType(Of S1PrintPreviewControl.S1PrintPreviewControl).First().Document
         Return String.Join(vbLf, Enumerable.Range(0, doc.Pages.Count).SelectMany(Function(i) doc.PageText(i)))
     End Function
+    ''' <summary>Runs the start and puts the user's options file back afterwards.</summary>
+    Public Shared Sub RunKeepingOptions(body As Action(Of Session), ParamArray args As String())
+        Dim saved As Xml.XmlDocument = Nothing
+        Try
+            Run(Sub(s)
+                    saved = OptionsFile()
+                    body(s)
+                End Sub, args)
+        Finally
+            If saved IsNot Nothing Then OptionsFile(saved)
+        End Try
+    End Sub
+
+    ''' <summary>Reads (no Doc) or writes the add-in's options file through its own isolated-storage class.</summary>
+    Public Shared Function OptionsFile(Optional doc As Xml.XmlDocument = Nothing) As Xml.XmlDocument
+        Const F = BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static
+        Dim name = CStr(GetType(VSNETcodePrint2008.Connect).Assembly.GetType("VSNETcodePrint2008.Main").GetMethod("getOptionsFileNameInIsolatedStorage", F).Invoke(Nothing, Nothing))
+        Dim store As New VSNETcodePrint2008.clsIsolatedStorageSupport
+        store.GetType().GetMethod("Initialse", F).Invoke(store, {Path.GetDirectoryName(name)})
+        If doc Is Nothing Then Return DirectCast(store.GetType().GetMethod("ReadOptions", F).Invoke(store, {name}), Xml.XmlDocument)
+        store.GetType().GetMethod("SaveOptions", F).Invoke(store, {doc, Path.GetFileName(name)})
+        Return doc
+    End Function
 End Class

@@ -1,12 +1,10 @@
 ' The toolbar, the preview window's own buttons, Register, Help and About, each from the start.
 Public Class ToolbarTests
-    Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance
     Private Shared ReadOnly AddIn As Assembly = GetType(VSNETcodePrint2008.Connect).Assembly
-    Private Shared ReadOnly Main As Type = AddIn.GetType("VSNETcodePrint2008.Main")
 
     <Fact>
     Public Sub ShowToolbarAddsAndRemovesTheBarAndKeepsItsPosition()
-        RunKeepingOptions(
+        Session.RunKeepingOptions(
             Sub(s)
                 s.Exec("ShowToolbar")
                 Dim bar = Toolbar(s)
@@ -23,7 +21,7 @@ Public Class ToolbarTests
 
     <Fact>
     Public Sub PrintWhatComboChoosesTheScopeOfTheToolbarPreview()
-        RunKeepingOptions(
+        Session.RunKeepingOptions(
             Sub(s)
                 s.Exec("ShowToolbar")
                 ToolbarItems(s).OfType(Of ToolStripComboBox).Single().SelectedItem = "Current ProjectItem"
@@ -39,7 +37,7 @@ Public Class ToolbarTests
         Dim file = Path.Combine(Path.GetTempPath(), "toolbar_save_test.html")
         IO.File.Delete(file)
         Try
-            RunKeepingOptions(
+            Session.RunKeepingOptions(
                 Sub(s)
                     s.Exec("Preview_CurrentProjectItem")
                     s.Answer = Function(f)
@@ -61,7 +59,7 @@ Public Class ToolbarTests
 
     <Fact>
     Public Sub RegisterStoresWhatIsTypedAndTheCopyStaysUnregistered()
-        RunKeepingOptions(
+        Session.RunKeepingOptions(
             Sub(s)
                 s.Answer = Function(f)
                                If f.GetType().Name <> "frmRegister" Then Return False
@@ -72,7 +70,7 @@ Public Class ToolbarTests
                            End Function
                 s.Exec("Register")
                 s.Answer = Nothing
-                Dim saved = StoredOptions().SelectSingleNode("//Registration")
+                Dim saved = Session.OptionsFile().SelectSingleNode("//Registration")
                 Assert.Equal("A User", saved.Attributes("UserName").Value)
                 Assert.Equal("1234-5678", saved.Attributes("RegistrationCode_DeveloperSuite").Value)
                 ' The check itself next runs at the next start or print run, and throws there on the key placeholders (issue 11).
@@ -83,7 +81,7 @@ Public Class ToolbarTests
 
     <Fact>
     Public Sub HelpAndAboutShowTheirText()
-        RunKeepingOptions(
+        Session.RunKeepingOptions(
             Sub(s)
                 s.Exec("ShowToolbar")
                 s.Click(AddressOf ToolbarItems(s).First(Function(i) i.Text = "Help").PerformClick)
@@ -108,35 +106,4 @@ Public Class ToolbarTests
         Dim items = s.Dte.Bars.MenuStrip.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "VS.NETcodePri&nt").DropDownItems
         Return DirectCast(items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Show Toolbar").Tag, VSHost.BarButton).FaceId
     End Function
-
-    ''' <summary>The add-in's own store of its options file: (store, file name).</summary>
-    Private Shared Function Store() As Tuple(Of Object, String)
-        Dim file = CStr(Main.GetMethod("getOptionsFileNameInIsolatedStorage", Flags).Invoke(Nothing, Nothing))
-        Dim iso = Activator.CreateInstance(AddIn.GetType("VSNETcodePrint2008.clsIsolatedStorageSupport"))
-        iso.GetType().GetMethod("Initialse", Flags).Invoke(iso, {Path.GetDirectoryName(file)})
-        Return Tuple.Create(iso, file)
-    End Function
-
-    Private Shared Function StoredOptions() As Xml.XmlDocument
-        Dim st = Store()
-        Return DirectCast(st.Item1.GetType().GetMethod("ReadOptions", Flags).Invoke(st.Item1, {st.Item2}), Xml.XmlDocument)
-    End Function
-
-    ''' <summary>Runs a session, then writes the options file back as the session found it.</summary>
-    Private Shared Sub RunKeepingOptions(body As Action(Of Session), ParamArray args As String())
-        Dim xml As String = Nothing
-        Try
-            Session.Run(Sub(s)
-                            xml = DirectCast(Main.GetField("g_xmlOptions", Flags).GetValue(Nothing), Xml.XmlDocument).OuterXml
-                            body(s)
-                        End Sub, args)
-        Finally
-            If xml IsNot Nothing Then
-                Dim doc As New Xml.XmlDocument With {.XmlResolver = Nothing}
-                doc.LoadXml(xml)
-                Dim st = Store()
-                st.Item1.GetType().GetMethod("SaveOptions", Flags).Invoke(st.Item1, {doc, Path.GetFileName(st.Item2)})
-            End If
-        End Try
-    End Sub
 End Class
