@@ -27,6 +27,20 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
+    Public Sub OkOnTheFirstOpeningGivesTheHostWindowBack()
+        Session.RunKeepingOptions(
+            Sub(s)
+                Dim window As New VSHost.HostWindow(s.Dte)
+                window.Show()
+                Options(s, Sub(f) Ctl(Of CheckBox)(f, "chkPrintTOC").Checked = False)
+                Assert.True(window.Enabled)
+                Dim menu = s.Dte.Bars.MenuStrip.Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Text = "VS.NETcodePri&nt")
+                s.Click(AddressOf menu.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "About").PerformClick)
+                Assert.StartsWith("frmAbout", s.Dialogs.Last())
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ResetDefaultsLoadsTheDefaultOptions()
         Dim before As Boolean, after As Boolean
         Session.RunKeepingOptions(

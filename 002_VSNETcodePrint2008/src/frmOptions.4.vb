@@ -249,7 +249,7 @@ Partial Public Class frmOptions
             g_objOptions.SaveOptions()
             ' The form is hidden, not closed, so the instance and its control state stay
             ' available.
-            Me.Visible = False
+            Me.DialogResult = DialogResult.OK
         Catch ex As Exception
             ShowError(ex, strStage)
         End Try
