@@ -172,10 +172,10 @@ Namespace VSHost
         Public ReadOnly Property Name As String
         Private ReadOnly m_Projects As New Projects
 
-        ''' <summary>Reads the .sln's Project lines; each project file is read from disk.</summary>
+        ''' <summary>Reads the .sln's Project lines; each project file is read from disk. Paths are handed out '\'-separated, as the host does.</summary>
         Public Sub New(dte As Dte, path As String)
             Me.Dte = dte
-            FullName = path
+            FullName = path.Replace(IO.Path.DirectorySeparatorChar, "\"c)
             Name = IO.Path.GetFileNameWithoutExtension(path)
             Dim re As New Text.RegularExpressions.Regex("^Project\(""\{([^}]+)\}""\)\s*=\s*""([^""]*)""\s*,\s*""([^""]*)""")
             For Each line In IO.File.ReadAllLines(path)
@@ -253,8 +253,8 @@ Namespace VSHost
             Me.Name = name
             Kind = "{" & typeGuid.ToUpperInvariant() & "}"
             If Kind = "{2150E333-8FDC-42A3-9474-1A3956D46DE8}" Then Kind = KindSolutionFolder : Return
-            FullName = path
-            Me.UniqueName = uniqueName
+            FullName = path.Replace(IO.Path.DirectorySeparatorChar, "\"c)
+            Me.UniqueName = uniqueName.Replace(IO.Path.DirectorySeparatorChar, "\"c)
             If Not IO.File.Exists(path) Then Return
             Dim dir = IO.Path.GetDirectoryName(path) & IO.Path.DirectorySeparatorChar
             Dim root = XDocument.Load(path).Root
@@ -400,7 +400,7 @@ Namespace VSHost
 
         Public ReadOnly Property FileNames(index As Short) As String Implements EnvDTE.ProjectItem.FileNames
             Get
-                Return Path
+                Return Path.Replace(IO.Path.DirectorySeparatorChar, "\"c)
             End Get
         End Property
 
@@ -562,7 +562,7 @@ Namespace VSHost
 
         Public ReadOnly Property FullName As String Implements EnvDTE.Document.FullName
             Get
-                Return Item.Path
+                Return Item.Path.Replace(IO.Path.DirectorySeparatorChar, "\"c)
             End Get
         End Property
 

@@ -85,6 +85,8 @@ Public Class CustomSelectionTests
                 s.Answer = FileDialog(file)
                 Press(s, w, "Save")
                 Assert.Equal(saved, IO.File.ReadAllLines(file))
+                Assert.Equal("Sample", Session.AllControls(w).OfType(Of TreeView).First().Nodes(0).Text)
+                Assert.All(saved, Sub(l) Assert.StartsWith("Sample\", l))
                 Press(s, w, "Refresh")
                 Assert.Empty(CheckedPaths(w))
                 Node(w, "ShapesVB|Shapes.vb").Checked = True
