@@ -81,15 +81,12 @@ Public Class S1PrintPreviewControl
             Dim pd As New System.Windows.Forms.PrintDialog
             Dim printManager As New C1.C1Preview.C1PrintManager
 
-            Dim pdoc As New System.Drawing.Printing.PrintDocument
             Dim nFromPage As Integer = 0
             Dim nToPage As Integer = 3
-            pdoc.PrinterSettings = New System.Drawing.Printing.PrinterSettings
 
-            ' The page limits come from a new, empty PrintDocument rather than from the previewed
-            ' document.
-            pd.PrinterSettings.MinimumPage = Export.ExportUtil.GetMinPageNumber(pdoc)
-            pd.PrinterSettings.MaximumPage = Export.ExportUtil.GetMaxPageNumber(pdoc)
+            ' The page limits come from the previewed document.
+            pd.PrinterSettings.MinimumPage = 1
+            pd.PrinterSettings.MaximumPage = m_PrintDocument.Pages.Count
 
             ' A FromPage or ToPage of zero means unset and takes the full range, otherwise the
             ' value is clamped; with pages 1 to 5, FromPage 0 becomes 1 and ToPage 9 becomes 5.
@@ -114,10 +111,8 @@ Public Class S1PrintPreviewControl
                 pd.AllowSomePages = False
                 pd.AllowSelection = False
             End If
-            ' IntPtr.Size is 8 in a 64-bit process, where the extended dialog is not requested.
-            If Not System.IntPtr.Size = 8 Then    ' 64 bit not supports UseEXDialog
-                pd.UseEXDialog = True
-            End If
+            ' The extended dialog is requested in both 32-bit and 64-bit processes.
+            pd.UseEXDialog = True
             If pd.ShowDialog = Windows.Forms.DialogResult.OK Then
                 nFromPage = pd.PrinterSettings.FromPage
                 nToPage = pd.PrinterSettings.ToPage
@@ -136,6 +131,7 @@ Public Class S1PrintPreviewControl
                                            pd.PrinterSettings, pd.PrinterSettings.DefaultPageSettings)
             End If
         Catch ex As Exception
+            ShowError(ex, Name)
         End Try
     End Sub
 
@@ -224,6 +220,7 @@ Public Class S1PrintPreviewControl
             Me.C1PrintPreviewControl.PreviewPane.Cursor = Cursors.Default
         Catch ex As Exception
             Me.C1PrintPreviewControl.PreviewPane.Cursor = Cursors.Default
+            ShowError(ex, sName)
         End Try
     End Sub
 
