@@ -155,7 +155,7 @@ Public Class S1RenderGrid
             If currentArg = "" Then
                 currentArg = aArg
             Else
-                currentArg &= " | " & aArg
+                currentArg &= Me.m_columnSeparator & aArg
             End If
         Next aArg
 
@@ -195,6 +195,7 @@ Public Class S1RenderGrid
             aCol = Me.Cols(HLimit).Style
             CurrentColumnFormat = CStr("")
             FLetters = aFormat
+            aCol.TextAlignVert = C1.C1Preview.AlignVertEnum.Top
 
 
             'Step 2. For each formatting letter, set the
@@ -238,7 +239,6 @@ Public Class S1RenderGrid
                         CurrentColumnFormat &= FLetter
                 End Select
             Next FLetter
-            aCol.TextAlignVert = C1.C1Preview.AlignVertEnum.Top
             'Step 3 : Change the Col width to the user supplied value.
             If Not CurrentColumnFormat.EndsWith("em") Then
                 CurrentColumnFormat &= "em"
@@ -296,7 +296,7 @@ Public Class S1RenderGrid
 
             'Step 4: Assume the symbol was found in the heading: remove it.
 
-            aHeader = Mid(aHeader, 2)
+            aHeader = Mid(aHeader, 3)
 
             'Step 5: Set the CenterNotSpecified variable so the
             'heading is rotated below.
