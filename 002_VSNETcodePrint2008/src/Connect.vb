@@ -1062,6 +1062,7 @@ Public Class Connect
         Dim f As frmRegister
         f = New frmRegister
         f.ShowDialog()
+        f.Dispose()
     End Sub
 
     '********************************************************************
@@ -1080,6 +1081,7 @@ Public Class Connect
         Dim f As frmAbout
         f = New frmAbout
         f.ShowDialog()
+        f.Dispose()
     End Sub
 
 
@@ -1107,7 +1109,7 @@ Public Class Connect
 
                 For Each Menucbc As CommandBarControl In menuBarControls
                     If (Menucbc.Caption = "VS.NetcodePri&nt") Then
-                        Menucbc.Enabled = True
+                        Menucbc.Enabled = Enabled
                         Exit For
                     End If
                 Next
