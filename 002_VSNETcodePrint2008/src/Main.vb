@@ -700,6 +700,7 @@ Module Main
         Else
             HasFunctionSignature = False
         End If
+        Return HasFunctionSignature
 
     End Function
     Friend Function isBasicMemberDeclaration(ByVal Source As String, ByRef MemberType As vsCMElement) As Boolean
@@ -891,7 +892,7 @@ Module Main
                     ' SQL Server database file
                     fXMLProjectItem = False
 
-                ElseIf System.IO.File.Exists(ProjectItem.FileNames(0)) And Not (ProjectItem.Name.ToLower = ".resx") Then
+                ElseIf System.IO.File.Exists(ProjectItem.FileNames(0)) And Not (ProjectItem.Name.ToLower.EndsWith(".resx")) Then
                     ' skip missing files    ... we don't want to print for instance, images in resource files
                     ' Peek at the file contents to see if the project item is indeed a XML file.
 
@@ -1001,7 +1002,7 @@ Module Main
             If ProjectItem.Kind = "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}" Then
                 strFileExtension = IO.Path.GetExtension(ProjectItem.FileNames(0))
                 Dim tempWin As Window
-                If Array.BinarySearch(FileExtensions, strFileExtension) > 0 Then
+                If Array.IndexOf(FileExtensions, strFileExtension.TrimStart("."c).ToLower) >= 0 Then
                     ' Open the file
                     tempWin = ProjectItem.Open("{7651A701-06E5-11D1-8EBD-00A0C90F26EA}") ' vsext_vk_Primary. Id of Primary View key.
                 End If
