@@ -25,6 +25,7 @@ Module basEncrypyDecrypt
         ByVal strOutputFile As String, ByVal bytKey() As Byte, _
         ByVal bytIV() As Byte, ByVal Direction As CryptoAction)
 
+        fsOutput = Nothing
         Try
 
             ' Declare the file streams
@@ -116,11 +117,15 @@ Module basEncrypyDecrypt
              'sure you let the person know what happened.
              'Otherwise, you will get errors.
                 If fsInput IsNot Nothing Then fsInput.Close()
-                If fsOutput IsNot Nothing Then fsOutput.Close()
+                If fsOutput IsNot Nothing Then
+                    fsOutput.Close()
+                    File.Delete(strOutputFile)
+                End If
                 ' A wrong key or an unencrypted input usually fails here when the final block is
                 ' checked.
                 MsgBox("This file cannot be encrypted.", _
                 MsgBoxStyle.Exclamation, "Invalid File")
+                Throw
         End Try
 
     End Sub 'EncryptOrDecryptFile
