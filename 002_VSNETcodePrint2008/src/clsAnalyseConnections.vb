@@ -223,10 +223,10 @@ Friend Class clsAnalyseConnections
                 ReDim Preserve vasPhrases(OpenBrackets)
                 vasPhrases(0) = SourceLine
             End If
-            ' True only with three or more phrases. "a = 1: b = 2" plus its line end gives two
-            ' phrases (UBound 1), so this stays False and the loop below stops after the first
+            ' True with two or more phrases. "a = 1: b = 2" plus its line end gives two
+            ' phrases (UBound 1), so this is True and the loop below analyses each
             ' phrase.
-            bSplitStatement = (UBound(vasPhrases) > 1)
+            bSplitStatement = (UBound(vasPhrases) > 0)
 
             'Work through each statement (there may be more than one
             While intStatementNr <= UBound(vasPhrases)
@@ -285,6 +285,7 @@ Friend Class clsAnalyseConnections
                                 Loop
                         End Select
                     Loop
+                    bInComment = False
                 End If
 
                 Dim strConstruct As String = ""
@@ -621,7 +622,7 @@ Friend Class clsAnalyseConnections
             iPos = m_ConnectionStack.Count - 1
             If iPos >= 0 Then
                 objTopKeyword = CType(m_ConnectionStack(iPos), clsConnection)
-                If StartKeyword Then
+                If StartKeyword Or EndKeyword Then
                     ' Members without their End line would otherwise pile up as nested starts.
                     ' A new Sub, Function or Property start on top of another such start
                     ' replaces it (case-insensitive compare).
