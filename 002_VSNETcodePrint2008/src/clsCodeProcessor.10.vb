@@ -434,6 +434,9 @@ Partial Friend Class clsCodeProcessor
 
                                 'insert a new rendercode with the picture
                                 If System.IO.File.Exists(picturePath) Then
+                                    ' Pending text is flushed first so the picture lands below the
+                                    ' line that names it.
+                                    m_RenderSourceCode.Flush()
                                     With m_PrintDocument
                                         Dim renderOb = New RenderArea
                                         Dim bmp = New RenderImage
@@ -445,6 +448,7 @@ Partial Friend Class clsCodeProcessor
                                         ' page height left over after the image.
                                         bmp.Y = "(page.height - img.height)/2"
                                         renderOb.Children.Add(bmp)
+                                        m_RenderCanvas.Children.Add(renderOb)
                                     End With
                                 End If
                             End If
