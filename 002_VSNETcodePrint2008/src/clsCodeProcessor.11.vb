@@ -121,6 +121,7 @@ Partial Friend Class clsCodeProcessor
                 ' Leaving the Try block by this jump still runs the Finally block. That block
                 ' resets the operation and printing mode, clears the cancel flag and closes the
                 ' windows this routine opened.
+                bCancel = True
                 GoTo SafeExit
             End If
 
@@ -1701,12 +1702,14 @@ Partial Friend Class clsCodeProcessor
             End If
 
             ' Print and export have already disposed the preview form on success, so this catches
-            ' print failures and cancellations. A preview that completes normally keeps its form
-            ' open.
-            If OutputType = enOutputType.otPrint Or bCancel Then
+            ' print and export failures and cancellations. A preview that completes normally keeps
+            ' its form open.
+            If OutputType = enOutputType.otPrint Or OutputType = enOutputType.otExport Or bCancel Then
                 If Not m_fPreview Is Nothing Then
                     m_fPreview.Close()
-                    m_fPreview.Dispose()
+                    ' Close raises FormClosed once the form has a window, and its handler clears
+                    ' m_fPreview.
+                    If Not m_fPreview Is Nothing Then m_fPreview.Dispose()
                     m_fPreview = Nothing
                 End If
             End If
