@@ -375,7 +375,11 @@ Partial Friend Class clsCodeProcessor
                                 End Select
                             Loop
                         End If
-                        TokenArray.Add(New Main.TokenEntry(Main.TOKEN_KINDS.TOKEN_NUMBER, tokenVal.ToString, inHeader, IsInHTMLTag))
+                        If tokenVal.Length = 1 Then
+                            TokenArray.Add(New Main.TokenEntry(Main.TOKEN_KINDS.TOKEN_OPERATOR, tokenVal.ToString, inHeader, IsInHTMLTag))
+                        Else
+                            TokenArray.Add(New Main.TokenEntry(Main.TOKEN_KINDS.TOKEN_NUMBER, tokenVal.ToString, inHeader, IsInHTMLTag))
+                        End If
 
                     Case "."
                         'number appearing after a period 
@@ -436,7 +440,7 @@ Partial Friend Class clsCodeProcessor
                     Case Chr(34)
                         tokenVal = New StringBuilder
                         tokenVal.Append(Ch)
-                        ' A quote right after a backslash stays inside the string. A doubled quote
+                        ' A backslash is an ordinary character inside the string. A doubled quote
                         ' closes the token, and the second quote starts a new string token, so
                         ' "a""b" gives "a" and "b". An unterminated string stops at the end of the
                         ' line.
@@ -456,7 +460,7 @@ Partial Friend Class clsCodeProcessor
                                         bEscapeBackSlash = False
                                     End If
                                 Case "\"
-                                    bEscapeBackSlash = True
+                                    bEscapeBackSlash = False
                                     tokenVal.Append(Ch)
                                 Case vbCr
                                     Exit Do
