@@ -105,9 +105,8 @@ Partial Friend Class clsCodeProcessor
                         Try
                             ' Keys are start lines, so two elements starting on the same line
                             ' collide, and SortedList.Add throws ArgumentException on a duplicate
-                            ' key. The retry uses the same key. If it throws again, control passes
-                            ' to the Catch around the Select Case, and this element's children are
-                            ' not walked.
+                            ' key. The retry adds only when the key is free, so the element already
+                            ' on that line keeps it and this element's children are still walked.
                             m_Members.Add(blkMember.StartLine, blkMember)
                         Catch ex As Exception
                             'if the add fails, likely because the startline key
@@ -115,7 +114,7 @@ Partial Friend Class clsCodeProcessor
                             'member details. Then force a resort of the list so it's
                             'in the right order.
                             getDuplicateMemberDetails(blkMember)
-                            m_Members.Add(blkMember.StartLine, blkMember)
+                            If Not m_Members.ContainsKey(blkMember.StartLine) Then m_Members.Add(blkMember.StartLine, blkMember)
                         End Try
                         'get this namespace's members
                         cEs = cN.Members
@@ -196,7 +195,7 @@ Partial Friend Class clsCodeProcessor
                             'member details. Then force a resort of the list so it's
                             'in the right order.
                             getDuplicateMemberDetails(blkMember)
-                            m_Members.Add(blkMember.StartLine, blkMember)
+                            If Not m_Members.ContainsKey(blkMember.StartLine) Then m_Members.Add(blkMember.StartLine, blkMember)
                         End Try
 
                         'get this class's members
@@ -254,7 +253,7 @@ Partial Friend Class clsCodeProcessor
                             'member details. Then force a resort of the list so it's
                             'in the right order.
                             getDuplicateMemberDetails(blkMember)
-                            m_Members.Add(blkMember.StartLine, blkMember)
+                            If Not m_Members.ContainsKey(blkMember.StartLine) Then m_Members.Add(blkMember.StartLine, blkMember)
                         End Try
 
                         'get this module's members
@@ -312,7 +311,7 @@ Partial Friend Class clsCodeProcessor
                             'member details. Then force a resort of the list so it's
                             'in the right order.
                             getDuplicateMemberDetails(blkMember)
-                            m_Members.Add(blkMember.StartLine, blkMember)
+                            If Not m_Members.ContainsKey(blkMember.StartLine) Then m_Members.Add(blkMember.StartLine, blkMember)
                         End Try
 
                     ' Interfaces are recorded, but their Members are not walked.
@@ -363,7 +362,7 @@ Partial Friend Class clsCodeProcessor
                             'member details. Then force a resort of the list so it's
                             'in the right order.
                             getDuplicateMemberDetails(blkMember)
-                            m_Members.Add(blkMember.StartLine, blkMember)
+                            If Not m_Members.ContainsKey(blkMember.StartLine) Then m_Members.Add(blkMember.StartLine, blkMember)
                         End Try
                     ' Delegates get no header or body adjustment; StartPoint and EndPoint are used
                     ' as they are.
@@ -414,7 +413,7 @@ Partial Friend Class clsCodeProcessor
                             'member details. Then force a resort of the list so it's
                             'in the right order.
                             getDuplicateMemberDetails(blkMember)
-                            m_Members.Add(blkMember.StartLine, blkMember)
+                            If Not m_Members.ContainsKey(blkMember.StartLine) Then m_Members.Add(blkMember.StartLine, blkMember)
                         End Try
                     Case EnvDTE.vsCMElement.vsCMElementFunction
                         Dim strParamList As String = ""
@@ -529,7 +528,7 @@ Partial Friend Class clsCodeProcessor
                             'member details. Then force a resort of the list so it's
                             'in the right order.
                             getDuplicateMemberDetails(blkMember)
-                            m_Members.Add(blkMember.StartLine, blkMember)
+                            If Not m_Members.ContainsKey(blkMember.StartLine) Then m_Members.Add(blkMember.StartLine, blkMember)
                         End Try
 
                     Case EnvDTE.vsCMElement.vsCMElementProperty
@@ -622,7 +621,7 @@ Partial Friend Class clsCodeProcessor
                             'member details. Then force a resort of the list so it's
                             'in the right order.
                             getDuplicateMemberDetails(blkMember)
-                            m_Members.Add(blkMember.StartLine, blkMember)
+                            If Not m_Members.ContainsKey(blkMember.StartLine) Then m_Members.Add(blkMember.StartLine, blkMember)
                         End Try
 
                     Case EnvDTE.vsCMElement.vsCMElementEvent
@@ -630,9 +629,9 @@ Partial Friend Class clsCodeProcessor
                         Dim startPoint As EditPoint
                         Dim intStartLine As Integer
 
-                        ' For events a found body point moves both lines. StartLine and
-                        ' BodyStartLine then hold the body line, so header lines above it are
-                        ' outside the range getMemberOnLine checks. Without a body point both stay
+                        ' For events a found body point moves BodyStartLine. StartLine keeps the
+                        ' earlier of StartPoint's line and the body line, so header lines stay
+                        ' inside the range getMemberOnLine checks. Without a body point both stay
                         ' at StartPoint's line.
                         startPoint = thisCodeElement.StartPoint.CreateEditPoint
                         intStartLine = startPoint.Line
@@ -643,7 +642,7 @@ Partial Friend Class clsCodeProcessor
                             ' specific code model type.
                             startPoint.MoveToPoint(thisCodeElement.GetStartPoint(vsCMPart.vsCMPartBody))
                             intBodyStartLine = startPoint.Line
-                            intStartLine = startPoint.Line
+                            intStartLine = Math.Min(intStartLine, startPoint.Line)
                         Catch ex As Exception
 
                         End Try
@@ -697,7 +696,7 @@ Partial Friend Class clsCodeProcessor
                             'member details. Then force a resort of the list so it's
                             'in the right order.
                             getDuplicateMemberDetails(blkMember)
-                            m_Members.Add(blkMember.StartLine, blkMember)
+                            If Not m_Members.ContainsKey(blkMember.StartLine) Then m_Members.Add(blkMember.StartLine, blkMember)
                         End Try
 
 
@@ -764,7 +763,7 @@ Partial Friend Class clsCodeProcessor
             ' A line counts as blank when nothing is left after trimming leading spaces and tabs.
             ' Blank lines are collected too, so a gap between the comment block and the member,
             ' and blank lines above the block, end up in the result. The loop stops at the first
-            ' non-blank line the pattern does not match. Because Or evaluates both sides, the
+            ' non-blank line the pattern does not match, or at the top of the file. Because Or evaluates both sides, the
             ' regex also runs on blank lines.
             Do While strLine.TrimStart(New Char() {" ", Chr(9)}).Length = 0 Or CommentRegEx.Match(strLine).Success
                 If bFirstLine Then
@@ -777,6 +776,7 @@ Partial Friend Class clsCodeProcessor
                 End If
                 bFirstLine = False
                 intStartLine = intStartLine - 1
+                If intStartLine < 1 Then Exit Do
                 strLine = Container.StartPoint.CreateEditPoint.GetLines(intStartLine, intStartLine + 1)
             Loop
             getFunctionComments = (sbComments.ToString)
