@@ -474,9 +474,9 @@ Partial Friend Class clsCodeProcessor
                         strText = srReader.ReadToEnd()
 
                         srReader.Close()
-                        ' Splitting on CR and LF as separate characters leaves an empty entry
-                        ' between the two characters of each CRLF.
-                        strSplit = strText.Split(ControlChars.CrLf.ToCharArray)
+                        ' Splitting on CR and LF as separate characters, the empty entry
+                        ' between the two characters of each CRLF is dropped.
+                        strSplit = strText.Split(ControlChars.CrLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
 
                         '   Parse each line in the string array
                         '       Split the line up into tokens using the Tab as the token
