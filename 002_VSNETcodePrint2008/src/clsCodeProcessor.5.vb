@@ -287,8 +287,8 @@ Partial Friend Class clsCodeProcessor
                 Next
 
                 ' GetLines takes absolute line numbers, so an edit point from any element in the
-                ' document can read any line. This one comes from the last member visited.
-                oEdit = xlElement.StartPoint.CreateEditPoint
+                ' document can read any line. This one comes from the type itself.
+                oEdit = CodeElement.StartPoint.CreateEditPoint
 
                 sClass = ""
                 ' StartLineNumber doubles as the loop variable, so after the loop it sits on the
@@ -328,7 +328,7 @@ Partial Friend Class clsCodeProcessor
 
                 ' A C# opening brace may sit on a later line than the class keyword, so the start
                 ' moves on to the first line containing "{". The search stops at EndLineNumber.
-                If xlElement.Language = vsCMLanguageCSharp Then
+                If CodeElement.Language = vsCMLanguageCSharp Then
                     Do While StartLineNumber <= EndLineNumber
                         If sClass.IndexOf("{") >= 0 Then
                             Exit Do
@@ -581,7 +581,7 @@ Partial Friend Class clsCodeProcessor
             End If
 
         Catch ex As Exception
-
+            ShowError(ex, "")
         End Try
 
     End Sub
@@ -726,7 +726,7 @@ Partial Friend Class clsCodeProcessor
                     End Try
                 End If
             Catch ex As Exception
-
+                ShowError(ex, sMessage)
             End Try
 
         Catch ex As Exception
@@ -758,7 +758,7 @@ Partial Friend Class clsCodeProcessor
             ' give the same result.
             sLanguage = After(sScript, "=").Trim.Replace("""", "")
             Select Case True
-                Case StartsWith(sLanguage, "JS")
+                Case StartsWith(sLanguage, "JS"), StartsWith(sLanguage, "JavaScript")
                     Return enSupportedLanguages.JSCRIPT
                 Case StartsWith(sLanguage, "VB")
                     Return enSupportedLanguages.BASIC
