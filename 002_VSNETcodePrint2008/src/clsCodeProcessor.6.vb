@@ -301,7 +301,7 @@ Partial Friend Class clsCodeProcessor
                     End Try
                 End If
 
-                If (g_CurrentProjectItem.Document IsNot Nothing) Then
+                If (ProjectItem.Document IsNot Nothing) Then
 
                     ' Set current context
                     g_CurrentProjectItem = ProjectItem
@@ -331,12 +331,13 @@ Partial Friend Class clsCodeProcessor
                         dteStartPoint.EndOfDocument()
                         strMember = "getLines(1," & CStr(dteStartPoint.Line) & ")"
 
-                        strDocumentText = dteEditPoint.GetLines(1, dteStartPoint.Line)
+                        strDocumentText = dteEditPoint.GetLines(1, dteStartPoint.Line + 1)
                     Catch
                         ' code view is not currently open for the project item
                         ' We just open the file and read all of its contents and then process the lines in the file :(
                         Dim sr As System.IO.StreamReader
 
+                        strFileName = ProjectItem.FileNames(1)
                         sr = System.IO.File.OpenText(strFileName)
                         strDocumentText = sr.ReadToEnd
 
