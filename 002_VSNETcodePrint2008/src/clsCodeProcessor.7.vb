@@ -318,8 +318,6 @@ Partial Friend Class clsCodeProcessor
                                 End If
                             End If
 
-                            myble = AppendText(l_Token.Value)
-
                             If IO.File.Exists(l_filename) Then
 
                                 ' Pending text is flushed first so the picture lands below the
