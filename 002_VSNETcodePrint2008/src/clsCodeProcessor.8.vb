@@ -97,7 +97,7 @@ Partial Friend Class clsCodeProcessor
 
                         objEndPoint.StartOfDocument()
                         objStartPoint.EndOfDocument()
-                        sSourceCode = objEndPoint.GetLines(1, objStartPoint.Line)
+                        sSourceCode = objEndPoint.GetLines(1, objStartPoint.Line + 1)
 
                         ' Line ends are reduced to a bare CR so the split below gives one entry
                         ' per line. With CRLF kept, every entry after the first would start with a
@@ -111,6 +111,7 @@ Partial Friend Class clsCodeProcessor
                         sr = System.IO.File.OpenText(sFullFileName)
 
                         sSourceCode = sr.ReadToEnd()
+                        sSourceCode = sSourceCode.Replace(vbCrLf, vbCr)
                         sr.Close()
 
                     End Try
@@ -258,8 +259,8 @@ Partial Friend Class clsCodeProcessor
                     sValue = Token.Value
 
 
-					If Token.inAttribute Then bPrintingXMLDocTags = True
                     bPrintingXMLDocTags = Token.inHeader
+					If Token.inAttribute Then bPrintingXMLDocTags = True
 
                     Select Case Token.Kind
                         Case TOKEN_KINDS.TOKEN_EOL
@@ -624,6 +625,7 @@ Partial Friend Class clsCodeProcessor
 
             If objSelection Is Nothing Then
                 MsgBox("Unable to determine current procedure", MsgBoxStyle.Exclamation)
+                OutputCurrentProcedure = True
                 Exit Function
             End If
 
@@ -699,9 +701,8 @@ Partial Friend Class clsCodeProcessor
 
                 Catch ex As Exception
                     ' Any exception in this block, including one raised while rendering, is
-                    ' reported as a cursor problem instead of going through ShowError.
-                    MsgBox("Unable to determine current procedure. " & vbCrLf & vbCrLf & "Please make sure that the cursor is not on a comment line and try again", MsgBoxStyle.Exclamation)
-                    OutputCurrentProcedure = True
+                    ' reported through ShowError.
+                    ShowError(ex, sDescription)
 
                     Exit Function
                 End Try
