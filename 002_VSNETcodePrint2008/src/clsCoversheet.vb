@@ -15,7 +15,7 @@ Public Class clsCoversheet
     Private Sub rtfReplace(ByRef ctrl As RichTextBox, ByVal FindString As String, ByVal ReplaceString As String)
 
         Dim myStart As Integer = 1
-        Do While myStart > 0
+        Do While myStart >= 0
             myStart = ctrl.Find(FindString)
             If myStart >= 0 Then
                 ctrl.SelectedText = ReplaceString
@@ -40,7 +40,7 @@ Public Class clsCoversheet
         Dim EnvVarValue As String = ""
         Dim keepgoing As Boolean = True
 
-        EnvStartPos = 1
+        EnvStartPos = 0
 
         Do While keepgoing
             EnvPosStart = ctrl.Find("%", EnvStartPos, RichTextBoxFinds.None)
@@ -121,14 +121,17 @@ Public Class clsCoversheet
                             ' here, which the message box in the Catch below reports. File number
                             ' 1 is closed before the RichTextBox loads the same file.
                             FileOpen(1, g_objOptions.General.CoverSheetFileName, OpenMode.Input, OpenAccess.Default, OpenShare.Default)
-                            CoverSheetLines = InputString(1, CInt(FileLen(g_objOptions.General.CoverSheetFileName)))
-                            FileClose(1)
+                            Try
+                                CoverSheetLines = InputString(1, CInt(FileLen(g_objOptions.General.CoverSheetFileName)))
+                            Finally
+                                FileClose(1)
+                            End Try
 
                             Dim templine As String = ""
 
-                            If g_objOptions.General.CoverSheetFileName.EndsWith(".txt") Then
+                            If g_objOptions.General.CoverSheetFileName.EndsWith(".txt", StringComparison.OrdinalIgnoreCase) Then
                                 rtfdoc.LoadFile(g_objOptions.General.CoverSheetFileName, RichTextBoxStreamType.PlainText)
-                            ElseIf g_objOptions.General.CoverSheetFileName.EndsWith(".rtf") Then
+                            ElseIf g_objOptions.General.CoverSheetFileName.EndsWith(".rtf", StringComparison.OrdinalIgnoreCase) Then
                                 rtfdoc.LoadFile(g_objOptions.General.CoverSheetFileName, RichTextBoxStreamType.RichText)
                             Else
                                 MsgBox("Failure to render the Coversheet. " & vbCrLf & vbCrLf & "File '" & g_objOptions.General.CoverSheetFileName & "' must have .txt or .rtf extension.", _
