@@ -200,7 +200,7 @@ Friend Class clsCssProcessor
                         myStringBuilder.Append(myChar)
 
                         'Look for a comment - could be exactly one "/" if it's an operator
-                        If PeekNextChar(WorkingStatement) = "/" Then
+                        If ParsingState <> Parsing_State.Parsing_property_value AndAlso PeekNextChar(WorkingStatement) = "/" Then
                             'Single line comment c++ style, tack on the end of the line and then push a comment onto the stack -- the "/"
                             matchCollection = Regex.Matches(WorkingStatement, "/[^\r]*", RegexOptions.IgnoreCase)
                             If matchCollection.Count >= 1 Then
@@ -257,7 +257,7 @@ Friend Class clsCssProcessor
                         End If
 
                     ' A backslash makes the following quote part of the string; any other
-                    ' character clears the escape. At vbCr the string stops without consuming it,
+                    ' character clears the escape. At vbCr or vbLf the string stops without consuming it,
                     ' so an unterminated string is still followed by an EOL token.
                     Case """", "'"
                         myStringBuilder = New System.Text.StringBuilder
@@ -269,7 +269,7 @@ Friend Class clsCssProcessor
                             Select Case myChar
                                 Case """", "'"
                                     myStringBuilder.Append(myChar)
-                                    If Not inEscapeSequence Then
+                                    If Not inEscapeSequence AndAlso myChar = myStringBuilder.ToString(0, 1) Then
                                         ' We've found the end of our string
                                         myChar = GetNextChar(WorkingStatement)
                                         Exit Do
@@ -278,7 +278,7 @@ Friend Class clsCssProcessor
                                 Case "\"
                                     inEscapeSequence = True
                                     myStringBuilder.Append(myChar)
-                                Case vbCr
+                                Case vbCr, vbLf
                                     Exit Do
                                 Case Else
                                     inEscapeSequence = False
