@@ -86,7 +86,7 @@ Friend Class clsFonts
     End Function
 
     ''' <summary>
-    ''' This indexer upper-cases with the current culture, not en-US like the other members. Setting
+    ''' This indexer upper-cases with the en-US culture, like the other members. Setting
     ''' an absent key adds it.
     ''' </summary>
     Friend Default Property Item(ByVal FontFor As String) As clsFont
@@ -97,11 +97,11 @@ Friend Class clsFonts
         'DICTIONARY BASED INDEXING, NOT ONE-UP NUMBERING
         'AS IN A COLLECTION.
         Get
-            Return (CType(Dictionary.Item(FontFor.ToUpper), clsFont))
+            Return (CType(Dictionary.Item(FontFor.ToUpper(g_enUS)), clsFont))
         End Get
 
         Set(ByVal Value As clsFont)
-            Dictionary.Item(FontFor.ToUpper) = Value
+            Dictionary.Item(FontFor.ToUpper(g_enUS)) = Value
         End Set
     End Property
 End Class
