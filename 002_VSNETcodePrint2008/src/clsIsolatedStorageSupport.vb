@@ -124,7 +124,7 @@ Public Class clsIsolatedStorageSupport
 
             Dim fileNames() As String = m_isf.GetFileNames(Path)
             If fileNames.Length <> 0 Then
-                m_isf.DeleteFile(Name)
+                m_isf.DeleteFile(Path)
             End If
         Catch ex As Exception
             Main.ShowError(ex, strErr)
@@ -144,9 +144,6 @@ Public Class clsIsolatedStorageSupport
             End If
             ' Create isFileStream for forcing data
             Dim Path As String = System.IO.Path.Combine(m_RootPath, System.IO.Path.GetFileName(Name))
-            Main.g_objTrace.LogTrace(String.Format("Create isFileStream for file '{0}'", Name))
-            ' FileMode.Create overwrites any earlier copy of this file in the store.
-            Dim isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(Path, FileMode.Create, FileAccess.Write, m_isf)
             ' Create xmlDocument
             Dim xmlDoc As XmlDocument = New XmlDocument
             ' With no resolver, DTDs and external entities referenced by the XML are not fetched.
@@ -155,11 +152,15 @@ Public Class clsIsolatedStorageSupport
             ' Name is read from the normal file system. Only its file name part is kept in the
             ' store.
             xmlDoc.Load(Name)            ' Load content from file
-            Main.g_objTrace.LogTrace(String.Format("Save file in IsoaltedStorage '{0}'", Name))
-            xmlDoc.Save(isFileStream)   ' Save data to IsolationStorage
-            ' Close used objects
-            isFileStream.Close()
-            isFileStream.Dispose()
+            Main.g_objTrace.LogTrace(String.Format("Create isFileStream for file '{0}'", Name))
+            ' FileMode.Create overwrites any earlier copy of this file in the store.
+            Using isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(Path, FileMode.Create, FileAccess.Write, m_isf)
+                Main.g_objTrace.LogTrace(String.Format("Save file in IsoaltedStorage '{0}'", Name))
+                xmlDoc.Save(isFileStream)   ' Save data to IsolationStorage
+                ' Close used objects
+                isFileStream.Close()
+                isFileStream.Dispose()
+            End Using
 
         Catch ex As Exception
             Main.ShowError(ex, strErr)
@@ -173,12 +174,13 @@ Public Class clsIsolatedStorageSupport
             Dim Path As String = System.IO.Path.Combine(m_RootPath, FileName)
             Main.g_objTrace.LogTrace(String.Format("Create IsolatedStorageFileStream for '{0}'", Path))
             ' FileMode.Create replaces the previous options file of the same name.
-            Dim isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(Path, FileMode.Create, FileAccess.Write, m_isf)
-            Main.g_objTrace.LogTrace(String.Format("Save XML file"))
-            xmlDoc.Save(isFileStream)   ' Save data to IsolationStorage
-            ' Close used objects
-            isFileStream.Close()
-            isFileStream.Dispose()
+            Using isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(Path, FileMode.Create, FileAccess.Write, m_isf)
+                Main.g_objTrace.LogTrace(String.Format("Save XML file"))
+                xmlDoc.Save(isFileStream)   ' Save data to IsolationStorage
+                ' Close used objects
+                isFileStream.Close()
+                isFileStream.Dispose()
+            End Using
         Catch ex As Exception
             Main.ShowError(ex, strErr)
         End Try
@@ -191,12 +193,13 @@ Public Class clsIsolatedStorageSupport
         Try
             Main.g_objTrace.SetContext(COMPONENT_NAME, "ReadOptions")
             Main.g_objTrace.LogTrace(String.Format("Create isFileStream for file '{0}'", storageFileName))
-            Dim isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(storageFileName, FileMode.Open, FileAccess.Read, m_isf)
-            Main.g_objTrace.LogTrace(String.Format("Load xmlDocument with options"))
-            ReadOptions.Load(isFileStream)   ' Load data from IsolationStorage
-            ' Close used objects
-            isFileStream.Close()
-            isFileStream.Dispose()
+            Using isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(storageFileName, FileMode.Open, FileAccess.Read, m_isf)
+                Main.g_objTrace.LogTrace(String.Format("Load xmlDocument with options"))
+                ReadOptions.Load(isFileStream)   ' Load data from IsolationStorage
+                ' Close used objects
+                isFileStream.Close()
+                isFileStream.Dispose()
+            End Using
         Catch ex As Exception
             Main.ShowError(ex, strErr)
         End Try
