@@ -86,7 +86,7 @@ Friend Class clsLanguageSupport
             g_objTrace.SetContext(COMPONENT_NAME, COMPONENT_METHOD, "")
             If (Contains(ID.Trim)) Then
                 g_objTrace.LogTrace("get stMessage")
-                msg = CType(Me.Dictionary(ID), Message)
+                msg = CType(Me.Dictionary(ID.Trim), Message)
                 ' Only the first two letters of a regional name are used, so "fr-CA" selects
                 ' French. Any code not listed falls back to English.
                 If (CultureName.IndexOf("-") > 0) Then
@@ -97,7 +97,7 @@ Friend Class clsLanguageSupport
                         sReturnMsg = msg.French
                     Case "en"
                         sReturnMsg = msg.English
-                    Case "gr"
+                    Case "gr", "de"
                         sReturnMsg = msg.German
                     Case "it"
                         sReturnMsg = msg.Italian
@@ -135,6 +135,8 @@ Friend Class clsLanguageSupport
                     MsgBox("Failure to open mesage text file. Please contact support at www.vendor-support.example" & vbCrLf & " Error: " & ex.Message, MsgBoxStyle.Critical)
                     sReturnMsg = "^Abort^"
                     g_fCancelPrinting = True
+                Finally
+                    m_cnn.Close()
                 End Try
                 sReturnMsg = " "
             End If
@@ -191,8 +193,7 @@ Friend Class clsLanguageSupport
                 If sControl <> "" Then
                     ControlText = ""
                     Select Case VB.TypeName(ctl)
-                        ' These types get no lookup, so ControlText stays empty and that empty
-                        ' text is still assigned below.
+                        ' These types get no lookup and keep their current text.
                         Case "AxVSPrinter", "CheckedListBox", "ColorPicker", "ComboBox", "ctrlDecimal", "ListBox", "ToolBar"
                             bDontReplace = True
                         Case "NumericUpDown", "PictureBox", "SplitterPanel", "TreeView", "TabControl", "SplitContainer", "StatusBar"
@@ -210,7 +211,7 @@ Friend Class clsLanguageSupport
                         ' A failure while setting Text is swallowed so that one control cannot
                         ' stop the rest.
                         g_objTrace.LogTrace(Name & "." & ctl.Name & "=" & ControlText)
-                        ctl.Text = ControlText
+                        If Not bDontReplace Then ctl.Text = ControlText
                     Catch ex1 As Exception
 
                     End Try
