@@ -330,6 +330,7 @@ Friend Class clsMessages
             ShowError(ex, strCaption)
             Return success
         End Try
+        Return success
 
     End Function
     Friend Sub Log(ByVal msg As String)
