@@ -69,11 +69,11 @@ Public Class clsProjectDetails
 
         m_rtLines.RowSizingMode = TableSizingModeEnum.Manual
 
-        ' The loop creates NumberOfCharactersAvailable + 1 fixed columns, and it leaves i one past
+        ' The loop creates NumberOfCharactersAvailable fixed columns, and it leaves i one past
         ' the last of them. The next two columns use i and i + 1, so the pages column is always
         ' the last column of the table. RenderLine depends on that when it writes to Cols.Count -
         ' 1.
-        For i = 0 To NumberOfCharactersAvailable
+        For i = 0 To NumberOfCharactersAvailable - 1
             m_rtLines.Cols(i).Width = New Unit(CharacterWidth, UnitTypeEnum.Twips)
             m_rtLines.Cols(i).SizingMode = TableSizingModeEnum.Fixed
         Next i
@@ -408,12 +408,9 @@ Public Class clsProjectDetails
                                     'skip looking at the *.designer.* that does not belong to the project item.
                                     If currentItemFile Like "*.designer.*" Or currentItemFile Like "*.xss" Or currentItemFile Like "*.xsc" Then
                                         ' just not interested in coutning the lines in these files in the total line count.
-                                        TotalLineCount = 0
                                     ElseIf hasFileCodeModel(g_CurrentProjectItem) Then
                                         'must be something like .wms file where FileCodeModel is Nothing
-                                        TotalLineCount = CountLines(g_CurrentProjectItem.FileNames(i))
-                                    Else
-                                        TotalLineCount = 0
+                                        TotalLineCount += CountLines(g_CurrentProjectItem.FileNames(i))
                                     End If
 
                                 Next i
@@ -596,12 +593,16 @@ Public Class clsProjectDetails
 
                 Try
                     For Each ppr In properties
-                        ' Any property that throws while its value is read ends the listing at
-                        ' that row. The rows already filled are still added to the canvas below.
-                        .FillCells(ppr.Name, ppr.Value.ToString(), ppr.Value.GetType.ToString)
+                        ' Any property that throws while its value is read is left out, and the
+                        ' listing goes on with the next one. The rows filled are added to the canvas below.
+                        Try
+                            .FillCells(ppr.Name, ppr.Value.ToString(), ppr.Value.GetType.ToString)
 
-                        .CurrentRowIndex += 1
-                        .CurrentColumnIndex = 0
+                            .CurrentRowIndex += 1
+                            .CurrentColumnIndex = 0
+                        Catch exProperty As Exception
+                            .CurrentColumnIndex = 0
+                        End Try
                     Next ppr
                 Catch ex As Exception
                     ' do nothing
