@@ -227,7 +227,7 @@ Public Class clsSolutionLoader
                     ' The module is handled through the CodeClass interface. If that cast fails,
                     ' the Catch below drops the module and everything under it.
                     classElement = thisCodeElement
-                    l_trnNode = parentNode.Nodes.Add(classElement.Name & ")")
+                    l_trnNode = parentNode.Nodes.Add(classElement.Name)
                     l_trnNode.ForeColor = Color.Blue
                     l_objNodeTag.Name = classElement.Name
                     l_objNodeTag.Kind = classElement.Kind
@@ -249,7 +249,7 @@ Public Class clsSolutionLoader
                     Dim StructElement As EnvDTE.CodeStruct
                     StructElement = thisCodeElement
 
-                    l_trnNode = parentNode.Nodes.Add(StructElement.Name & ")")
+                    l_trnNode = parentNode.Nodes.Add(StructElement.Name)
                     l_objNodeTag.Name = StructElement.Name
                     l_objNodeTag.Kind = StructElement.Kind
                     l_objNodeTag.KindName = StructElement.Kind.ToString
@@ -606,6 +606,9 @@ Public Class clsSolutionLoader
                                         l_trnNode.SelectedImageIndex = 10
                                         l_trnNode.ImageIndex = 11
 
+                                    ElseIf ProjectItem.FileCodeModel Is Nothing Then
+                                        l_trnNode.ImageIndex = 1
+                                        l_trnNode.SelectedImageIndex = 1
                                     ElseIf ProjectItem.FileCodeModel.Language = vsCMLanguageCSharp Then
                                         l_trnNode.ImageIndex = 12
                                         l_trnNode.SelectedImageIndex = 12
@@ -620,7 +623,12 @@ Public Class clsSolutionLoader
                                         l_trnNode.SelectedImageIndex = 1
                                     End If
                                 End If
-                                LoadProjectItems(l_trnNode, ProjectItem.ContainingProject, LoadCodeElements)
+                                For Each l_objSubItem As EnvDTE.ProjectItem In ProjectItem.ProjectItems
+                                    LoadProjectItem(l_trnNode, l_objSubItem, LoadCodeElements)
+                                    If g_fCancelPrinting Then
+                                        Exit For
+                                    End If
+                                Next
                             End If
                         Catch ex As Exception
                             ' nothing to do...
@@ -740,7 +748,7 @@ Public Class clsSolutionLoader
                             l_lngStartLine = l_lngStartLine + 1
                             ' Make the endline one line before the first codeelement start point.
                             l_lngEndLineDeclarations = l_lngEndLineDeclarations - 1
-                            If l_lngEndLineDeclarations <> l_lngStartLine AndAlso (TypeOf ParentNode.Tag Is EnvDTE.CodeClass Or TypeOf ParentNode.Tag Is EnvDTE.CodeNamespace) Then
+                            If l_lngEndLineDeclarations <> l_lngStartLine AndAlso (TypeOf CType(ParentNode.Tag, NodeTag).Item Is EnvDTE.CodeClass Or TypeOf CType(ParentNode.Tag, NodeTag).Item Is EnvDTE.CodeNamespace) Then
                                 l_trnNodeDeclarations = ParentNode.Nodes.Add("[Class/Module Declarations]")
                                 l_trnNodeDeclarations.Tag = CodeElement
 
