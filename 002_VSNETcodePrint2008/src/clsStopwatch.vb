@@ -70,13 +70,13 @@ Public Class clsStopwatch
         m_Stopwatch.Stop()
         Dim message As String
         With m_Stopwatch.Elapsed
-            ' Milliseconds are divided by ten with floating division, so 456 ms gives 45.6, which
-            ' is shown as 46 hundredths.
+            ' Milliseconds are divided by ten with integer division, so 456 ms gives 45, which
+            ' is shown as 45 hundredths.
             message = _
                 String.Format("{0:00}:{1:00}:{2:00}.{3:00}:  " & _
                               "{4}  {5}   {6}", _
                               .Hours, .Minutes, .Seconds, _
-                              .Milliseconds / 10, ComponentName, _
+                              .Milliseconds \ 10, ComponentName, _
                               MemberName, TracePoint)
         End With
         ' The timer is reset after logging so the next Start begins at zero. Without the reset,
