@@ -612,6 +612,7 @@ Public Class clsTOC
             intLevel = 0
             OutputTocNode(outlnNodeOutline, trwSolution, ndx, ndx.Checked, _
                       intLevel, False)
+            objLoader.Dispose()
 
         Catch ex As Exception
             ShowError(ex, MEMBER_NAME)
