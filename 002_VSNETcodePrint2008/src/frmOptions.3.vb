@@ -58,7 +58,7 @@ Partial Public Class frmOptions
             ' which hides any outline left from an earlier selection.
             e.Graphics.DrawRectangle(l_CheckPen, l_LineBounds)
         Else
-            e.Graphics.DrawRectangle(New Pen(Color.White), l_LineBounds)
+            e.Graphics.DrawRectangle(Pens.White, l_LineBounds)
         End If
 
         ' Together with the first Inflate this moves every side in by 6 pixels: an item at (0,0)
@@ -80,6 +80,9 @@ Partial Public Class frmOptions
         ' Draws the focus cue only when the item has focus; nothing else in this routine marks
         ' focus.
         e.DrawFocusRectangle()
+
+        l_CheckPen.Dispose()
+        l_DrawPen.Dispose()
 
     End Sub
 
@@ -178,7 +181,7 @@ Partial Public Class frmOptions
                         objNewFont.Size = CInt(Me.cboFontSize.Text)
                     Next
 
-                    If objNewFont.IndividuallySet = False Then
+                    If objNewFont Is Nothing OrElse objNewFont.IndividuallySet = False Then
                         ' now set all the dynamically created fonts that have not been
                         ' individually set
                         For intIndex = 1 To m_FontKeys.Count
@@ -237,7 +240,7 @@ Partial Public Class frmOptions
         If CBool(e.State And DrawItemState.Selected) Then
             e.Graphics.DrawRectangle(l_CheckPen, l_LineBounds)
         Else
-            e.Graphics.DrawRectangle(New Pen(Color.White), l_LineBounds)
+            e.Graphics.DrawRectangle(Pens.White, l_LineBounds)
         End If
 
         l_LineBounds.Inflate(-4, -4)
@@ -256,6 +259,9 @@ Partial Public Class frmOptions
         e.Graphics.DrawLine(l_DrawPen, l_ItemBoundsLeftX, l_ItemBoundsLeftY, l_ItemBoundsRightX, l_ItemBoundsRightY)
 
         e.DrawFocusRectangle()
+
+        l_CheckPen.Dispose()
+        l_DrawPen.Dispose()
 
     End Sub
 
