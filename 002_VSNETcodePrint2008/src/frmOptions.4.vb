@@ -330,10 +330,11 @@ Partial Public Class frmOptions
                 Next
             End If
 
-            ' The paper list is rebuilt only when more than one printer is listed.
-            If cmbDevice.Items.Count > 1 Then
+            ' The paper list is rebuilt only when at least one printer is listed.
+            If cmbDevice.Items.Count > 0 Then
                 cmbPaperSizes.Items.Clear()
                 Dim ps As Drawing.Printing.PaperSize
+                Dim originalKind As Drawing.Printing.PaperKind = pd.PaperKind
                 ' Paper sizes are read for the printer stored in the options, not for whatever
                 ' cmbDevice shows.
                 For Each ps In pd.PaperSizes(g_objOptions.Printer.Device)
@@ -349,9 +350,10 @@ Partial Public Class frmOptions
                         MsgBox(ex.ToString)
                     End Try
                 Next
+                pd.PaperKind = originalKind
                 For i = 0 To cmbPaperSizes.Items.Count - 1
                     Dim clsMV As clsMultipleValues = DirectCast(cmbPaperSizes.Items.Item(i), clsMultipleValues)
-                    If pd.PaperKind = clsMV.getID Then
+                    If g_objOptions.Printer.PaperSize = clsMV.getID Then
                         cmbPaperSizes.SelectedIndex = i
                         Exit For
                     End If
