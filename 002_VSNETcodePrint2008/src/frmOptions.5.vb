@@ -300,6 +300,9 @@ Partial Public Class frmOptions
 
             ShowError(excep, THIS_PROC)
 
+        Finally
+            g_LoadingOptions = False
+
         End Try
 		
 	End Sub
