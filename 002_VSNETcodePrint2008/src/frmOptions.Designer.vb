@@ -1575,7 +1575,7 @@ Partial Class frmOptions
         '
         'tbLeftAlignBitmap
         '
-        Me.tbLeftAlignBitmap.ImageIndex = 5
+        Me.tbLeftAlignBitmap.ImageIndex = 4
         Me.tbLeftAlignBitmap.Name = "tbLeftAlignBitmap"
         Me.tbLeftAlignBitmap.Tag = "Left"
         '
