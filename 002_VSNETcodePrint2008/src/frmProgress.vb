@@ -110,9 +110,8 @@ Public Class frmProgress
                     If SubTitle <> "" Then
                         lblFeedbackSubTitle.Text = SubTitle
                     End If
-                    ' This value must be 1 to 100. The zero adjustment below comes after this
-                    ' line, so 0 throws here and the Catch skips the rest, DoEvents included.
-                    pbrGenerate.Value = CInt(CurrentValue)
+                    ' Values outside the bar range of 1 to 100 are held to the nearest end.
+                    pbrGenerate.Value = Math.Max(pbrGenerate.Minimum, Math.Min(pbrGenerate.Maximum, CurrentValue))
                     pb = Nothing
             End Select
 
