@@ -533,6 +533,9 @@ Here:
                                     ProjectItem.Kind = "{EA6618E8-6E24-4528-94BE-6889FE16485C}" Then
                                 objChildNode.SelectedImageIndex = 10
                                 objChildNode.ImageIndex = 11
+                            ElseIf ProjectItem.FileCodeModel Is Nothing Then
+                                objChildNode.ImageIndex = 1
+                                objChildNode.SelectedImageIndex = 1
                             ElseIf ProjectItem.FileCodeModel.Language = vsCMLanguageCSharp Then
                                 objChildNode.ImageIndex = 12
                                 objChildNode.SelectedImageIndex = 12
