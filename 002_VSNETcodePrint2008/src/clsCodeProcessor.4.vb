@@ -154,10 +154,7 @@ Partial Friend Class clsCodeProcessor
                 ' processed without being opened.
                 Dim strExtension As String = System.IO.Path.GetExtension(ProjectItem.FileNames(0))
                 If ProjectItem.Kind = "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}" Then
-                    ' Array.BinarySearch only works if FileExtensions is sorted with the default
-                    ' comparer. The extension's case must also match the stored entry, because
-                    ' Option Compare Text does not affect this search.
-                    If Array.BinarySearch(FileExtensions, strExtension) >= 0 Then
+                    If Array.IndexOf(FileExtensions, strExtension.TrimStart("."c).ToLower) >= 0 Then
                         aIn = ProjectItem.Open("{7651A701-06E5-11D1-8EBD-00A0C90F26EA}")
                     End If
                 End If
