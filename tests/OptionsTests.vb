@@ -13,8 +13,12 @@ Public Class OptionsTests
                                Page(f, "Line Numbers") : Ctl(Of CheckBox)(f, "chkPrintLineNumbers").Checked = False
                                Page(f, "Misc") : Ctl(Of CheckBox)(f, "chkPrintTOC").Checked = False
                                Page(f, "Fonts") : Ctl(Of ComboBox)(f, "cboFontSize").Text = "14"
+                               ' The one printer here lists its paper sizes.
+                               Dim papers = Ctl(Of ComboBox)(f, "cmbPaperSizes")
+                               papers.SelectedItem = papers.Items.Cast(Of Object).First(Function(p) p.ToString() = "US Letter")
                            End Sub)
                 Dim saved = Session.OptionsFile()
+                Assert.Equal("1", saved.SelectSingleNode("Options/Printer/@PaperSize").Value)
                 Assert.Equal("0", saved.SelectSingleNode("Options/General/@PrintTOC").Value)
                 Assert.Equal("0", saved.SelectSingleNode("Options/General/@PrintConnections").Value)
                 Assert.Equal("0", saved.SelectSingleNode("Options/LineNumbers/@Print").Value)

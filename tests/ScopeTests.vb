@@ -56,7 +56,7 @@ Public Class ScopeTests
     <Fact>
     Public Sub SelectedProjectsAndItemsFollowTheSolutionExplorer()
         Dim r = Preview("Preview_SelectedProjects", "/select", "InventoryCS")
-        Assert.Contains("60 public class Product : IStock", r.Rows)
+        Assert.Contains("62 public class Product : IStock", r.Rows)
         Assert.Equal(Inventory, Headers(r.Rows))
         r = Preview("Preview_SelectedProjectItems", "/select", "ShapesVB/Shapes.vb,InventoryCS/Styles/Site.css")
         Assert.Equal({"ShapesVB Shapes.vb", "InventoryCS Site.css"}, Headers(r.Rows))
