@@ -25,7 +25,7 @@ Public Class DetailsTests
             End Sub, "/select", "InventoryCS")
     End Sub
 
-    ''' <summary>The project comes from the active document, else from the selected project or file (S23); with neither, a message and no preview.</summary>
+    ''' <summary>The project comes from the active document, else from the selected project or file; with neither, a message and no preview.</summary>
     <Theory>
     <InlineData("/edit ShapesVB/Shapes.vb:5-6")>
     <InlineData("/select ShapesVB/Shapes.vb")>

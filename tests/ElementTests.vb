@@ -23,8 +23,8 @@ Public Class ElementTests
         Shows(Preview("CurrentProcedure", "InventoryCS/Inventory.cs:43"), {"get { return quantity; }"}, {"// How many", "public void Add"})
     End Sub
 
-    ''' <summary>Also: VB comments keep the comment colour (S1), the selected function's body is indented under it as
-    ''' its member line is found (S5), and comment lines ending the selection are printed.</summary>
+    ''' <summary>Also: VB comments keep the comment colour, the selected function's body is indented under it as
+    ''' its member line is found, and comment lines ending the selection are printed.</summary>
     <Fact>
     Public Sub PreviewCurrentSelection()
         Dim drawn As IEnumerable(Of (Text As String, X As Double, Color As Color)) = Nothing

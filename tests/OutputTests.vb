@@ -16,7 +16,7 @@ Public Class OutputTests
                 Dim footers = rows.Select(Function(r) Text.RegularExpressions.Regex.Match(r, "day, .* (\d+) of (\d+)$")).Where(Function(m) m.Success).ToList()
                 Assert.Equal(Enumerable.Range(1, footers.Count), footers.Select(Function(m) CInt(m.Groups(1).Value)))
                 Assert.All(footers, Sub(m) Assert.Equal(CStr(footers.Count), m.Groups(2).Value))
-                ' A child item is output once (S2); each project's index holds its own names only (S4).
+                ' A child item is output once; each project's index holds its own names only.
                 Assert.Single(rows, Function(r) r.EndsWith("public static class Labels"))
                 Assert.Single(rows, Function(r) r = "Circle 4")
                 Assert.Single(rows, Function(r) r = "Product 12, 14")

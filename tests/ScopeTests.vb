@@ -47,7 +47,7 @@ Public Class ScopeTests
         r = Preview("Preview_CurrentProjectItem", "/edit", "ShapesVB/ShapeTools.vb")
         Assert.Contains("4 Public Module ShapeTools", r.Rows)
         Assert.Equal({"ShapesVB ShapeTools.vb"}, Headers(r.Rows))
-        ' The selected item with its dependent item, output once (S2).
+        ' The selected item with its dependent item, output once.
         r = Preview("Preview_CurrentProjectItem", "/select", "InventoryCS/Inventory.cs")
         Assert.Equal({"InventoryCS Inventory.cs", "InventoryCS Inventory.Labels.cs"}, Headers(r.Rows))
         Assert.Single(r.Rows, Function(x) x.EndsWith("public static class Labels"))
@@ -60,7 +60,7 @@ Public Class ScopeTests
         Assert.Equal(Inventory, Headers(r.Rows))
         r = Preview("Preview_SelectedProjectItems", "/select", "ShapesVB/Shapes.vb,InventoryCS/Styles/Site.css")
         Assert.Equal({"ShapesVB Shapes.vb", "InventoryCS Site.css"}, Headers(r.Rows))
-        ' Only a project selected: no item to output, an empty preview and no error (S11).
+        ' Only a project selected: no item to output, an empty preview and no error.
         r = Preview("Preview_SelectedProjectItems", "/select", "ShapesVB")
         Assert.NotNull(r.Rows)
         Assert.DoesNotContain(r.Dialogs, Function(d) d.StartsWith("frmError"))

@@ -73,7 +73,7 @@ Public Class ToolbarTests
                 Dim saved = Session.OptionsFile().SelectSingleNode("//Registration")
                 Assert.Equal("A User", saved.Attributes("UserName").Value)
                 Assert.Equal("1234-5678", saved.Attributes("RegistrationCode_DeveloperSuite").Value)
-                ' The check itself next runs at the next start or print run, and throws there on the key placeholders (issue 11).
+                ' The check itself next runs at the next start or print run, and throws there on the key placeholders.
                 s.Exec("About")
                 Assert.Contains("Unregistered copy", s.Dialogs.Last())
             End Sub)
