@@ -1,11 +1,5 @@
 ' Plain stand-in of the Visual Studio host's interfaces (Extensibility, EnvDTE, EnvDTE80, VSLangProj, CommandBars); the classes that serve them are in namespace VSHost (HostDte.vb, HostCodeModel.vb, HostCommandBars.vb).
-' host_surface.vb -- companion of host.md (shapes only, bodies to be written).
 ' The host API surface that VSNETcodePrint2008 compiles against, declared as it is used.
-' Verification: this file plus stubs for the NON-host missing types (C1*, S1PrintPreviewControl,
-' HTMLParser, OutlinesSupport, ctrlDecimal, Belvenex.ColorPicker, clsChabiWala, ...) compiles
-' part 002 with zero errors that involve these types. Removing any member below adds an error,
-' except where a comment says otherwise. Everything here is a declaration. A stand-in implements
-' it with classes of its own, in another namespace.
 ' Deviation from the real PIAs, by design:
 '  * the DTE.Windows collection type is NOT named "Windows". A type EnvDTE.Windows breaks
 '    "Windows.Forms.*" at frmCustomSelection.vb:39,100 and clsCodeProcessor.11.vb:906.
