@@ -68,7 +68,6 @@ Partial Friend Class clsCodeProcessor
             End If
 
 
-            'QC #1722 VSNET
             'get line to output: apply tabs
             Select Case Language
                 ' Only C# and J# are expanded. Any other language leaves Text empty and the line
@@ -170,9 +169,8 @@ Partial Friend Class clsCodeProcessor
                 g_LineNumber = CurrentLineNumber
             End If
 
-            'VSNET2003 QC #2239: don't output <PageBreak> Tags
+            'don't output <PageBreak> Tags
             strCommentOrStringTrimmedLine = Text.Replace(" ", "")
-            'QC Ticket # 2588 
             If (Includes(strCommentOrStringTrimmedLine, "<PageBreak>")) Or _
                 Includes(strCommentOrStringTrimmedLine, "<NextPage>") Or _
                 Includes(strCommentOrStringTrimmedLine, "<NewPage>") Then
@@ -254,9 +252,7 @@ Partial Friend Class clsCodeProcessor
             m_LineNumberMargin = 0
             prevLength = -1
 
-            'QC #2091 VSNET EXE
             'If we have a blank line; len will be 0 for a blank line. 
-            ''QC #2367, #2385
             '\r is needed to add line numbers to empty lines because len is 0
             If Len(Text) = 0 Then
                 Text = vbCr
@@ -346,8 +342,8 @@ Partial Friend Class clsCodeProcessor
                             SetStyle(enSTYLES.OUTLINES, inHeader, MemberKind)
                             ro = AppendText(tokenEntry.Value)
                         Case Main.TOKEN_KINDS.TOKEN_PREPROCESSOR_KEYWORD
-                            'remove preprocessor statements from code #1256
-                            'VSNET2003: print the preprocessor characters #2309
+                            'remove preprocessor statements from code
+                            'print the preprocessor characters
                             SetStyle(enSTYLES.PREPROCESSOR_KEYWORD, inHeader, MemberKind)
                             ro = AppendText(tokenEntry.Value)
                             SetStyle(enSTYLES.TEXT, inHeader, MemberKind)
@@ -372,7 +368,6 @@ Partial Friend Class clsCodeProcessor
                             'Write this in COMMENT style
                             tempStr = ""
                             tempStr = tokenEntry.Value
-                            'VSNET2003 QC #2361
                             'Take out any vbcr and vblf text, so when we search for the page 
                             'break test it will not break en line. Replace text, not. VB string 
                             'Instr won't cover the <PageBreak> command if it breaks on a line. 
@@ -380,7 +375,6 @@ Partial Friend Class clsCodeProcessor
                             'untouched.
                             tempStr = Replace(tempStr, " ", "", 1, -1, CompareMethod.Text)
 
-                            'QC Ticket # 2588 
                             If (Includes(tempStr, "<PageBreak>")) Or _
                                     Includes(tempStr, "<NextPage>") Or _
                                     Includes(tempStr, "<NewPage>") Then
@@ -462,7 +456,6 @@ Partial Friend Class clsCodeProcessor
                         Case Main.TOKEN_KINDS.TOKEN_KEYWORD
                             Dim wordInDictionary As Boolean = False
                             'set style for keywords
-                            ''QC #2267
                             'take closed delegates and other special objects into account
                             If g_objKeywords.isKeyword(tokenEntry.Value, Language) And Not _
                             m_PreviousToken.Value = (".") And Not m_PreviousToken.Value = "!" Then

@@ -186,7 +186,7 @@ Friend Class clsLanguageSupport
                 Return False
             End If
             For Each ctl In ctlLoad.Controls
-                'TRT 092941 Labels for Duplicate Printout Does Not translate and Remove System Variable Does not show properly.
+                'Labels for Duplicate Printout Does Not translate and Remove System Variable Does not show properly.
                 sControl = ctl.Name
                 Dim bDontReplace As Boolean = False
                 ' Controls without a name are skipped together with their children.
@@ -201,12 +201,12 @@ Friend Class clsLanguageSupport
                         Case Else
 
                     End Select
-                    If Not bDontReplace Then 'TRT 078166 Screen does not open if message looks like a date or number.
+                    If Not bDontReplace Then 'Screen does not open if message looks like a date or number.
                         ' A named control with no row in the sheet gets one added under its name
                         ' and receives a single space.
                         ControlText = getMessageForControl(Name, sControl)
                     End If
-                    'TRT 19874 Add support to load text into the screen controls
+                    'Add support to load text into the screen controls
                     Try
                         ' A failure while setting Text is swallowed so that one control cannot
                         ' stop the rest.
@@ -373,7 +373,7 @@ Friend Class clsLanguageSupport
         End While
     End Sub
 
-    Friend Function LoadMessages(ByVal MessagesFor As String) As Boolean 'TRT 19771 Improve performance on language text load.
+    Friend Function LoadMessages(ByVal MessagesFor As String) As Boolean 'Improve performance on language text load.
 
         Const COMPONENT_METHOD As String = "LoadAllMessages" 'compnt & v_sMethodName
         Dim cmd As OleDbCommand
@@ -409,7 +409,7 @@ Friend Class clsLanguageSupport
             ' Common, OutputLayout and OptionsPreview are loaded once, until RemoveAll. Common
             ' comes first so that [id] references in later sheets can resolve. A sheet that fails
             ' shows a message and sets the cancel flag, but the remaining sheets are still tried.
-            If m_CommonLoaded = False Then 'TRT 19771 First time through load the common messges
+            If m_CommonLoaded = False Then 'First time through load the common messges
                 cmd = New OleDbCommand("Select * from [" & "Common" & "$]", m_cnn)
                 da.SelectCommand = cmd
                 Try

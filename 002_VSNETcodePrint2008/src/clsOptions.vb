@@ -995,7 +995,7 @@ Friend Class clsOptions
             g_objTrace.SetContext(COMPONENT_NAME, "LoadOptions", "")
             '
             ' Loads the options from the file options.xml.
-            ' BUGZILLA #3793 Determine the state of the current file
+            ' Determine the state of the current file
             Dim currentOptionsFileName As String = ""
             ' Set dividers array length.
             g_objOptions.Dividers = New stDivider(15) {}
@@ -1354,7 +1354,7 @@ Friend Class clsOptions
                         .Printer.Device = strSystemDefaultPrinterName
                     End If
 
-                    ' Bugzilla #3448 - the PaperBin values depend on the printer that has been set, so they are not restored.
+                    ' The PaperBin values depend on the printer that has been set, so they are not restored.
                     .Printer.PaperSize = CType( _
                         LoadOption(sKey, "PaperSize", _
                                    Printing.PaperKind.A3, 0, 255), Printing.PaperKind)
