@@ -32,7 +32,7 @@ Public Class Connect
     Private m_AddInInstance As EnvDTE.AddIn
     Private m_cbbShowToolbar As CommandBarButton
     Private m_MyMenuCommandBarControl As CommandBarControl
-    Private oLevel1CommanBarPopup As CommandBarPopup = Nothing
+    Private oLevel1CommandBarPopup As CommandBarPopup = Nothing
     Private WithEvents oPrintWhat As CommandBarComboBox
 
     '********************************************************************
@@ -40,14 +40,12 @@ Public Class Connect
     '********************************************************************
 
     Private Function CreateToolbar() As Boolean
-        Dim ctlEqu As CommandBarButton
-        Dim ctlParameterAs As CommandBarButton
+        Dim ctlPrint As CommandBarButton
         Dim ctlOptions As CommandBarButton
-        Dim ctlShowToolbar As CommandBarButton
+        Dim ctlPreview As CommandBarButton
         Dim ctlCustomSelection As CommandBarControl
         Dim ctlRegister As CommandBarButton
         Dim ctlHelp As CommandBarButton
-        Dim ctlAbout As CommandBarButton
         Dim Message As String = ""
         Dim objCombo As CommandBarComboBox
         Dim cbToolBar As Microsoft.VisualStudio.CommandBars.CommandBar
@@ -59,8 +57,6 @@ Public Class Connect
         Dim cmdCustomSelection As EnvDTE.Command
         Dim cmdHelp As EnvDTE.Command
         Dim cmdRegister As EnvDTE.Command
-        Dim cmdShowToolbar As EnvDTE.Command
-        Dim cmdAbout As EnvDTE.Command
         Try
 
             g_objTrace.SetContext(COMPONENT_NAME, "CreateToolbar", "")
@@ -160,13 +156,13 @@ Public Class Connect
 
             'Print
             g_objTrace.LogTrace("Add toolbar button - Print")
-            cmdPreview = AddMenuEntry("VSNETcodePrint2008_Print", g_objMessages.getCommonMessageText("Print"), g_objMessages.getCommonMessageText("Print"), 4)
-            ctlEqu = cmdPreview.AddControl(g_objToolbar, g_objToolbar.Controls.Count + 1)
+            cmdPrint = AddMenuEntry("VSNETcodePrint2008_Print", g_objMessages.getCommonMessageText("Print"), g_objMessages.getCommonMessageText("Print"), 4)
+            ctlPrint = cmdPrint.AddControl(g_objToolbar, g_objToolbar.Controls.Count + 1)
 
             'Preview
             g_objTrace.LogTrace("Add toolbar button - Preview")
-            cmdPrint = AddMenuEntry("VSNETcodePrint2008_Preview", g_objMessages.getCommonMessageText("Preview"), g_objMessages.getCommonMessageText("Preview"), 5)
-            ctlShowToolbar = cmdPrint.AddControl(g_objToolbar, g_objToolbar.Controls.Count + 1)
+            cmdPreview = AddMenuEntry("VSNETcodePrint2008_Preview", g_objMessages.getCommonMessageText("Preview"), g_objMessages.getCommonMessageText("Preview"), 5)
+            ctlPreview = cmdPreview.AddControl(g_objToolbar, g_objToolbar.Controls.Count + 1)
 
             'Export
             g_objTrace.LogTrace("Add toolbar button - Export")
@@ -231,7 +227,7 @@ Public Class Connect
         Dim oLevel2CommandPopup As CommandBarPopup
         Dim oTmpControl As CommandBarControl
         Dim menuBarControls As CommandBarControls
-        Dim cmdShowToolbar As EnvDTE.Command
+        Dim cmdEntry As EnvDTE.Command
 
         Try
 
@@ -413,12 +409,12 @@ Public Class Connect
                             m_MyMenuCommandBarControl = menuBarControls.Add(MsoControlType.msoControlPopup, Type.Missing, Type.Missing, Type.Missing, True)
 
                             g_objTrace.LogTrace("  Level 1: Cast it to CommandBarPopup")
-                            oLevel1CommanBarPopup = CType(m_MyMenuCommandBarControl, Microsoft.VisualStudio.CommandBars.CommandBarPopup)
+                            oLevel1CommandBarPopup = CType(m_MyMenuCommandBarControl, Microsoft.VisualStudio.CommandBars.CommandBarPopup)
                             g_objTrace.LogTrace("  Level 1: Set the caption")
-                            oLevel1CommanBarPopup.Caption = Caption
+                            oLevel1CommandBarPopup.Caption = Caption
 
                             g_objTrace.LogTrace("  Level 1: Set the name")
-                            oLevel1CommanBarPopup.CommandBar.Name = Parameter
+                            oLevel1CommandBarPopup.CommandBar.Name = Parameter
 
                             g_objTrace.LogTrace("  Level 1: Make it visible")
                             m_MyMenuCommandBarControl.Visible = True
@@ -430,7 +426,7 @@ Public Class Connect
 
                             If LevelBelow = 3 Then
                                 g_objTrace.LogTrace("  Level 2: Create CommandBarPopup: Parameter='" & Parameter & "', Caption= '" & Caption & "'")
-                                oLevel2CommandPopup = AddSubMenu(oLevel1CommanBarPopup, Parameter, Caption)
+                                oLevel2CommandPopup = AddSubMenu(oLevel1CommandBarPopup, Parameter, Caption)
                                 If Divider.CompareTo("TRUE") = 0 Then
                                     oLevel2CommandPopup.BeginGroup = True
                                 End If
@@ -454,8 +450,8 @@ Public Class Connect
                                 ' AddMenuEntry returns an existing named command unchanged, so
                                 ' FaceId only takes effect when the command is first created. The
                                 ' Show Toolbar face is set again after the loop for that reason.
-                                cmdShowToolbar = AddMenuEntry(Parameter, Caption, "", FaceId)
-                                oTmpControl = cmdShowToolbar.AddControl(oLevel1CommanBarPopup.CommandBar, oLevel1CommanBarPopup.CommandBar.Controls.Count + 1)
+                                cmdEntry = AddMenuEntry(Parameter, Caption, "", FaceId)
+                                oTmpControl = cmdEntry.AddControl(oLevel1CommandBarPopup.CommandBar, oLevel1CommandBarPopup.CommandBar.Controls.Count + 1)
 
                                 oLevel2 = CType(oTmpControl, CommandBarButton)
                                 If Divider.CompareTo("TRUE") = 0 Then
@@ -471,10 +467,10 @@ Public Class Connect
 
                         Case 3
                             g_objTrace.LogTrace("  Level 3: Create CommandBarButton for '" & Caption & "'")
-                            cmdShowToolbar = AddMenuEntry(Parameter, Caption, "", FaceId)
+                            cmdEntry = AddMenuEntry(Parameter, Caption, "", FaceId)
                             ' Level 3 rows attach to the most recent level 2 popup, so a level 3
                             ' row must never come before the first popup row.
-                            oTmpControl = cmdShowToolbar.AddControl(oLevel2CommandPopup.CommandBar, oLevel2CommandPopup.CommandBar.Controls.Count + 1)
+                            oTmpControl = cmdEntry.AddControl(oLevel2CommandPopup.CommandBar, oLevel2CommandPopup.CommandBar.Controls.Count + 1)
 
                             oLevel3 = CType(oTmpControl, CommandBarButton)
                             If Divider.CompareTo("TRUE") = 0 Then
