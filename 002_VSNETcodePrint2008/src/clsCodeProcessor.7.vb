@@ -52,7 +52,7 @@ Partial Friend Class clsCodeProcessor
 
             Dim l_Token As TokenEntry = New TokenEntry
 
-            Dim myble As RenderObject
+            Dim ro As RenderObject
             Dim Lines() As String
             Dim i As Integer
 
@@ -60,7 +60,7 @@ Partial Friend Class clsCodeProcessor
 
             Dim l_outline As String = ""
 
-            myble = Nothing
+            ro = Nothing
 
             If g_fCancelPrinting Then Exit Try
 
@@ -231,7 +231,7 @@ Partial Friend Class clsCodeProcessor
                     ' it, including after the last word.
                     Lines = l_Token.Value.Split(" ")
                     For i = 0 To Lines.Length - 1
-                        myble = AppendText(Lines(i) + " ")
+                        ro = AppendText(Lines(i) + " ")
                     Next
 
 
@@ -257,14 +257,14 @@ Partial Friend Class clsCodeProcessor
 
                     Case TOKEN_KINDS.TOKEN_COLLAPSIBLE_TEXT
                         SetStyle(enSTYLES.OUTLINES, inHeader, MemberKind)
-                        myble = AppendText(l_Token.Value)
+                        ro = AppendText(l_Token.Value)
 
                     Case TOKEN_KINDS.TOKEN_VISIBLE_WHITESPACE
-                        myble = AppendText(l_Token.Value)
+                        ro = AppendText(l_Token.Value)
 
                     Case TOKEN_KINDS.TOKEN_HTML_TAG_DELIMITER_START, TOKEN_KINDS.TOKEN_HTML_TAG_DELIMITER_END
                         SetStyle(enSTYLES.TEXT, inHeader, MemberKind)
-                        myble = AppendText(l_Token.Value)
+                        ro = AppendText(l_Token.Value)
 
                     Case TOKEN_KINDS.TOKEN_COMMENT
 
@@ -289,7 +289,7 @@ Partial Friend Class clsCodeProcessor
                         If l_Token.Value <> "" Then
                             Lines = l_Token.Value.Split(" ")
                             For i = 0 To Lines.Length - 1
-                                myble = AppendText(Lines(i) + " ")
+                                ro = AppendText(Lines(i) + " ")
                             Next
 
                         End If
@@ -349,12 +349,12 @@ Partial Friend Class clsCodeProcessor
 
                         Lines = l_Token.Value.Split(" ")
                         For i = 0 To Lines.Length - 1
-                            myble = AppendText(Lines(i) + " ")
+                            ro = AppendText(Lines(i) + " ")
                         Next
 
                     Case TOKEN_KINDS.TOKEN_NUMBER
                         SetStyle(enSTYLES.NUMBER, inHeader, MemberKind)
-                        myble = AppendText(l_Token.Value)
+                        ro = AppendText(l_Token.Value)
 
                     Case TOKEN_KINDS.TOKEN_KEYWORD
 
@@ -368,32 +368,32 @@ Partial Friend Class clsCodeProcessor
                             SetStyle(enSTYLES.IDENTIFIER, inHeader, MemberKind)
                         End If
 
-                        myble = AppendText(l_Token.Value)
+                        ro = AppendText(l_Token.Value)
                         ' Keywords and identifiers go into the index together with their rendered
                         ' object, so index entries can point back to where they were printed.
-                        m_objIndex.Add(l_Token.Value, myble)
+                        m_objIndex.Add(l_Token.Value, ro)
 
 
                     Case TOKEN_KINDS.TOKEN_IDENTIFIER
                         SetStyle(enSTYLES.IDENTIFIER, inHeader, MemberKind)
-                        myble = AppendText(l_Token.Value)
-                        m_objIndex.Add(l_Token.Value, myble)
+                        ro = AppendText(l_Token.Value)
+                        m_objIndex.Add(l_Token.Value, ro)
 
                     Case TOKEN_KINDS.TOKEN_OPERATOR
                         SetStyle(enSTYLES.TEXT, inHeader, MemberKind)
-                        myble = AppendText(l_Token.Value)
+                        ro = AppendText(l_Token.Value)
 
 
                     Case TOKEN_KINDS.TOKEN_TEXT
 
                         SetStyle(enSTYLES.TEXT, inHeader, MemberKind)
-                        myble = AppendText(l_Token.Value)
+                        ro = AppendText(l_Token.Value)
 
                     Case Else
 
                         SetStyle(enSTYLES.IDENTIFIER, inHeader, MemberKind)
                         If l_Token.Value <> "" Then
-                            myble = AppendText(l_Token.Value)
+                            ro = AppendText(l_Token.Value)
                         End If
 
                 End Select
@@ -442,7 +442,7 @@ Partial Friend Class clsCodeProcessor
             Dim firstCodeLine As Integer
             Dim codeEditPoint As EditPoint = CodeElement.StartPoint.CreateEditPoint
             Dim outputFunctionBody As Boolean
-            Dim logCodeElement As Boolean
+            Dim inAttribute As Boolean
             Dim uFunctionKind As vsCMElement
 
             g_CurrentCodeElement = CodeElement
@@ -680,12 +680,12 @@ Partial Friend Class clsCodeProcessor
                         m_RenderSourceCode.IndentSize = g_objOptions.CSharpIndentSize
                         l_codeLine = getSourceCodeLine(codeEditPoint, l_lineNumber)
                         l_codeLine = NormaliseSourceCode(l_codeLine)
-                        OutputStatementSharp(enSupportedLanguages.CSHARP, l_lineNumber, l_codeLine, uFunctionKind, l_codeLine, outputFunctionBody, logCodeElement, False, False)
+                        OutputStatementSharp(enSupportedLanguages.CSHARP, l_lineNumber, l_codeLine, uFunctionKind, l_codeLine, outputFunctionBody, inAttribute, False, False)
                     ElseIf isJSharpProjectItem(g_CurrentProjectItem) Then
                         m_RenderSourceCode.IndentSize = g_objOptions.JSharpIndentSize
                         l_codeLine = getSourceCodeLine(codeEditPoint, l_lineNumber)
                         l_codeLine = NormaliseSourceCode(l_codeLine)
-                        OutputStatementSharp(enSupportedLanguages.JSHARP, l_lineNumber, l_codeLine, uFunctionKind, l_codeLine, outputFunctionBody, logCodeElement, False, False)
+                        OutputStatementSharp(enSupportedLanguages.JSHARP, l_lineNumber, l_codeLine, uFunctionKind, l_codeLine, outputFunctionBody, inAttribute, False, False)
                     End If
 
                     'is this line the start of an outline
