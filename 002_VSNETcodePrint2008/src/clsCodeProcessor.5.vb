@@ -515,13 +515,13 @@ Partial Friend Class clsCodeProcessor
     Public Sub getDuplicateMemberDetails(ByRef objMember As CodeElementMember)
 
         Dim codeElements As EnvDTE.CodeElements
-        Dim codeElemeny As CodeElement
+        Dim element As CodeElement
         Dim iLine As Integer
         Dim oEdit As EnvDTE.EditPoint
         Dim sCodeLine As String
         Dim sBuffer As String = ""
 
-        Dim sExt As String
+        Dim sKeyword As String
         Dim oEndEdit As EnvDTE.EditPoint
         Dim iEndLine As Integer
         Dim sEndLine As String
@@ -539,30 +539,30 @@ Partial Friend Class clsCodeProcessor
                     'This code is to find the number of instances of the same named member and to find each member and isolate the starting line number
                     Try
 
-                        For Each codeElemeny In codeElements
-                            oEdit = codeElemeny.StartPoint.CreateEditPoint
+                        For Each element In codeElements
+                            oEdit = element.StartPoint.CreateEditPoint
 
-                            For iLine = 1 To codeElemeny.EndPoint.Line
+                            For iLine = 1 To element.EndPoint.Line
                                 ' The member kind name, minus its "vsCMElement" prefix, gives the
                                 ' keyword. Example: vsCMElementFunction gives "Function", which is
                                 ' matched as " Function " and closed by a line starting "End
                                 ' Function".
-                                sExt = After(objMember.Kind.ToString, "vsCMElement")
+                                sKeyword = After(objMember.Kind.ToString, "vsCMElement")
 
                                 sCodeLine = getSourceCodeLine(oEdit, iLine)
-                                If InStr(sCodeLine, objMember.MemberName, CompareMethod.Text) > 0 And InStr(sCodeLine, " " & sExt & " ", CompareMethod.Text) > 0 Then
+                                If InStr(sCodeLine, objMember.MemberName, CompareMethod.Text) > 0 And InStr(sCodeLine, " " & sKeyword & " ", CompareMethod.Text) > 0 Then
                                     'Found the starting line text at this point
                                     oEndEdit = oEdit
                                     'Take starting line number
                                     objMember.StartLine = iLine
                                     oEndEdit.MoveToLineAndOffset(iLine, 1)
-                                    For iEndLine = iLine To codeElemeny.EndPoint.Line
+                                    For iEndLine = iLine To element.EndPoint.Line
 
                                         sEndLine = oEndEdit.GetLines(iEndLine, iEndLine + 1)
                                         ' When no "End" line is found before the element ends,
                                         ' EndLine keeps its previous value while StartLine is
                                         ' still updated.
-                                        If sEndLine.Trim().StartsWith("End " + sExt) = True Then
+                                        If sEndLine.Trim().StartsWith("End " + sKeyword) = True Then
                                             objMember.EndLine = iEndLine
                                             Exit For
 
