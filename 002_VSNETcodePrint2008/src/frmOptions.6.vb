@@ -11,10 +11,10 @@ Partial Public Class frmOptions
         Dim strHTMLState As String = ""
         Dim objDocument As S1PrintPreviewControl.S1PrintDocument
         Dim lngItem As Long
-        Dim Dim_StandardPropertyBlock As Boolean
-        Dim Dim_Function_Sub_Handler As Boolean
+        Dim inAttribute As Boolean
+        Dim inHeader As Boolean
         Dim htmlParseStatus As HTMLParser.Parser.ParseStatus
-        Dim vsCMArgument As EnvDTE.vsCMElement
+        Dim pendingKind As EnvDTE.vsCMElement
         Dim CodeFragment As String
         Const Method_Name As String = "UpdatePreview"
 
@@ -276,7 +276,7 @@ Partial Public Class frmOptions
                 ' The state starts as Class rather than Other, so the first real line of every
                 ' sample (for example "Option Strict On") is passed to the output as a class start
                 ' even though no marker comes before it.
-                vsCMArgument = EnvDTE.vsCMElement.vsCMElementClass
+                pendingKind = EnvDTE.vsCMElement.vsCMElementClass
 
                 s.PreparetNextLine()
 
@@ -290,8 +290,8 @@ Partial Public Class frmOptions
                         ' samples contain no markers, so they never request dividers.
                         If CodeFragment.StartsWith("'<namespace>") Then
                             ' Namespace
-                            Dim_Function_Sub_Handler = True
-                            vsCMArgument = EnvDTE.vsCMElement.vsCMElementNamespace
+                            inHeader = True
+                            pendingKind = EnvDTE.vsCMElement.vsCMElementNamespace
                             ' Dividers(3) is used for namespaces, Dividers(2) for classes and
                             ' Dividers(1) for procedures. Any kind other than DIVIDER_LINE leaves
                             ' DrawDivider unchanged.
@@ -302,9 +302,9 @@ Partial Public Class frmOptions
                         ElseIf CodeFragment.StartsWith("'<class>") Then
                             ' div for Class / Modules vsCMElementClass 
 
-                            Dim_Function_Sub_Handler = True
+                            inHeader = True
 
-                            vsCMArgument = EnvDTE.vsCMElement.vsCMElementClass
+                            pendingKind = EnvDTE.vsCMElement.vsCMElementClass
 
                             'drawdivider
                             Select Case g_objOptions.Dividers(2).Kind
@@ -320,8 +320,8 @@ Partial Public Class frmOptions
                                 ' Index 2, because Index += 1 runs for the marker entry first.
                                 Index = 1
                             End If
-                            Dim_Function_Sub_Handler = True
-                            vsCMArgument = EnvDTE.vsCMElement.vsCMElementFunction
+                            inHeader = True
+                            pendingKind = EnvDTE.vsCMElement.vsCMElementFunction
 
                             Select Case g_objOptions.Dividers(1).Kind
 
@@ -334,15 +334,15 @@ Partial Public Class frmOptions
                             ' Only the first real line after a marker is passed with the marker's
                             ' element kind. The state then drops to Other, so the following lines
                             ' are output as ordinary statements.
-                            If vsCMArgument = EnvDTE.vsCMElement.vsCMElementNamespace Or vsCMArgument = EnvDTE.vsCMElement.vsCMElementClass Or vsCMArgument = EnvDTE.vsCMElement.vsCMElementFunction Then
-                                method = vsCMArgument
-                                vsCMArgument = EnvDTE.vsCMElement.vsCMElementOther
+                            If pendingKind = EnvDTE.vsCMElement.vsCMElementNamespace Or pendingKind = EnvDTE.vsCMElement.vsCMElementClass Or pendingKind = EnvDTE.vsCMElement.vsCMElementFunction Then
+                                method = pendingKind
+                                pendingKind = EnvDTE.vsCMElement.vsCMElementOther
                             Else
                                 method = EnvDTE.vsCMElement.vsCMElementOther
                             End If
 
                             If Lang = enSupportedLanguages.BASIC Then
-                                g_objCodeProcessor.OutputStatementBasic(Index, CodeFragment, method, CodeFragment, Dim_Function_Sub_Handler, False, False)
+                                g_objCodeProcessor.OutputStatementBasic(Index, CodeFragment, method, CodeFragment, inHeader, False, False)
                                 ' DrawDivider is set back to MIN after each output line, so a
                                 ' requested divider is drawn once and not repeated on the lines
                                 ' that follow.
@@ -351,30 +351,30 @@ Partial Public Class frmOptions
                                 ' The handler flag must be cleared after the element's first line.
                                 ' Otherwise every later line would be output as the start of a
                                 ' declaration.
-                                Dim_Function_Sub_Handler = False
+                                inHeader = False
                             ElseIf Lang = enSupportedLanguages.CSHARP Then
-                                g_objCodeProcessor.OutputStatementSharp(enSupportedLanguages.CSHARP, Index, CodeFragment, method, CodeFragment, Dim_Function_Sub_Handler, Dim_StandardPropertyBlock, False, False)
+                                g_objCodeProcessor.OutputStatementSharp(enSupportedLanguages.CSHARP, Index, CodeFragment, method, CodeFragment, inHeader, inAttribute, False, False)
                                 g_objCodeProcessor.DrawDivider = enDividers.MIN
 
-                                Dim_Function_Sub_Handler = False
+                                inHeader = False
 
                             ElseIf Lang = enSupportedLanguages.JSHARP Then
-                                g_objCodeProcessor.OutputStatementSharp(enSupportedLanguages.JSHARP, Index, CodeFragment, method, CodeFragment, Dim_Function_Sub_Handler, Dim_StandardPropertyBlock, False, False)
+                                g_objCodeProcessor.OutputStatementSharp(enSupportedLanguages.JSHARP, Index, CodeFragment, method, CodeFragment, inHeader, inAttribute, False, False)
                                 g_objCodeProcessor.DrawDivider = enDividers.MIN
                                 s.IndentSize = g_objOptions.CSharpIndentSize
-                                Dim_Function_Sub_Handler = False
+                                inHeader = False
 
                             ElseIf Lang = enSupportedLanguages.HTML Then
                                 g_objCodeProcessor.OutputHTML(CodeFragment, htmlParseStatus, strHTMLState, False)
                                 s.IndentSize = g_objOptions.HTMLIndentSize
                                 g_objCodeProcessor.DrawDivider = enDividers.MIN
-                                Dim_Function_Sub_Handler = False
+                                inHeader = False
 
                             ElseIf Lang = enSupportedLanguages.CSS Then
                                 g_objCodeProcessor.OutputCSSStatement(enSupportedLanguages.CSS, Index, CodeFragment, parsingSelector)
                                 g_objCodeProcessor.DrawDivider = enDividers.MIN
                                 s.IndentSize = g_objOptions.CSSIndentSize
-                                Dim_Function_Sub_Handler = False
+                                inHeader = False
                             End If
 
                         End If
