@@ -43,7 +43,6 @@ Friend Class clsAnalyseConnections
     ''' their defaults.
     ''' </summary>
     Public Sub Initialise()
-        Dim strEmbolden As String = ""
 
         Try
             'List the Construct modifiers
@@ -128,7 +127,7 @@ Friend Class clsAnalyseConnections
 
     End Sub
 
-    ' Method       : AnalyseStatement
+    ' Method       : AnalyseStatementBasic
     ' Inputs       : SourceLine - the sourceline (which may contain more than one statement (separated by ':')
     '                Header - TRUE if we know we are in the first line of a connecting construct (Sub MyName)
     ' Description  : Analyse the statement and push/pop keywords from the connect stack as necessary
@@ -147,7 +146,6 @@ Friend Class clsAnalyseConnections
         Dim sbThis As System.Text.StringBuilder
         Dim strToken As String
         Dim strKeyword As String
-        Dim strEmbolden As String = ""
         Dim objThis As Main.TokenEntry
 
         Dim iToken As Integer
@@ -325,7 +323,7 @@ Friend Class clsAnalyseConnections
                         bNotKeyword = False
                         Select Case strKeyword
                             Case "If"
-                                Dim bIsMultiStatment As Boolean = True       'Assume this is a multiline if by default
+                                Dim bIsMultiStatement As Boolean = True       'Assume this is a multiline if by default
                                 'Should now search the statement, part in part out of start kdeyword connectors
                                 'Purpose:
                                 'Do not find a spurious match in a comnent midway
@@ -365,14 +363,14 @@ Friend Class clsAnalyseConnections
                                         'Ooops got a 'Then' in to make sure there is nothing after it
                                         If Trim(Mid(strThis, pos1 + 5)) <> "" Then
                                             'Code following the Then so not Multi - line
-                                            bIsMultiStatment = False
+                                            bIsMultiStatement = False
                                         End If
                                     End If
 
                                 ElseIf Left(strThis, 3) = "if(" Then
-                                    bIsMultiStatment = False
+                                    bIsMultiStatement = False
                                 End If
-                                If bIsMultiStatment Then Me.PushKeyword(strKeyword, True, False, False, bSplitStatement)
+                                If bIsMultiStatement Then Me.PushKeyword(strKeyword, True, False, False, bSplitStatement)
                             Case Else
 
                                 ' Look for vb end of construct in case this starts a interface
@@ -431,7 +429,7 @@ Friend Class clsAnalyseConnections
             End While
 
         Catch excep As System.Exception
-            ShowError(excep, strEmbolden)
+            ShowError(excep, "")
         End Try
         ' This runs even after an exception. The top entry is always removed from the stack
         ' and returned, or Nothing when the stack is empty.
@@ -499,7 +497,7 @@ Friend Class clsAnalyseConnections
         End If
 
     End Function
-    ' Method       : AnalyseStatementC#
+    ' Method       : AnalyseStatementSharp
     ' Inputs       : Language
     '                          Options
     '                          Tokens
@@ -507,7 +505,6 @@ Friend Class clsAnalyseConnections
     ' Description  : Analyse the statement and push/pop keywords from the connect stack as necessary
     '                
     Public Function AnalyseStatementSharp(ByVal Language As Main.enSupportedLanguages, ByVal Tokens As ArrayList, ByVal TokenIndex As Integer, ByVal FirstPrintPosition As Double, ByVal Header As Boolean) As clsConnection
-        Dim strEmbolden As String = ""
         Dim bWellBracketed As Boolean
         Dim iToken As Integer
 
@@ -590,7 +587,7 @@ Friend Class clsAnalyseConnections
             Next
 
         Catch excep As System.Exception
-            ShowError(excep, strEmbolden)
+            ShowError(excep, "")
         End Try
 
         'Must have been a simple line or we messed up, whatever send 'em home status
@@ -599,7 +596,6 @@ Friend Class clsAnalyseConnections
     End Function
 
     Public Sub PushKeyword(ByVal Keyword As String, ByRef StartKeyword As Boolean, ByRef MiddleKeyword As Boolean, ByRef EndKeyword As Boolean, ByVal KeywordOnSameLine As Boolean)
-        Dim strEmbolden As String = ""
         Dim bPush As Boolean
         Dim iPos As Integer
         Dim objNewKeyword As clsConnection
@@ -672,7 +668,7 @@ Friend Class clsAnalyseConnections
             End If
 
         Catch excep As System.Exception
-            ShowError(excep, strEmbolden)
+            ShowError(excep, "")
         End Try
     End Sub
     ''' <summary>
@@ -680,7 +676,6 @@ Friend Class clsAnalyseConnections
     ''' indexes raise inside the Try, go to ShowError, and Nothing is returned.
     ''' </summary>
     Public Function PopKeyword(Optional ByVal Index As Integer = -1) As clsConnection
-        Dim strEmbolden As String = ""
         Dim pos As Integer
         Dim objThis As clsConnection = Nothing
 
@@ -704,7 +699,7 @@ Friend Class clsAnalyseConnections
             End If
 
         Catch excep As System.Exception
-            ShowError(excep, strEmbolden)
+            ShowError(excep, "")
         End Try
         PopKeyword = objThis
     End Function
