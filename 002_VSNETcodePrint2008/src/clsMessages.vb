@@ -17,7 +17,7 @@ Friend Class clsMessages
     ''' Culture starts as "en-GB" until the Culture property is set.
     ''' </summary>
     Private m_culture As String = "en-GB"
-    Private m_xmEnglishLanguagelDocument As New XmlDocument
+    Private m_xmlEnglishLanguageDocument As New XmlDocument
     Private m_xmlLanguagesDocument As New XmlDocument
     Private m_xmlTranslatedLanguageDocument As New XmlDocument
     ''' <summary>
@@ -31,7 +31,7 @@ Friend Class clsMessages
     ''' </summary>
     Public ReadOnly Property EnglishLanguagelDocument() As XmlDocument
         Get
-            Return m_xmEnglishLanguagelDocument
+            Return m_xmlEnglishLanguageDocument
         End Get
     End Property
     Public ReadOnly Property TranslatedLanguageDocument() As XmlDocument
@@ -48,7 +48,7 @@ Friend Class clsMessages
     Public Function getComponent(ByVal ControlName As String, ByVal ID As String) As XmlElement
         Dim component As XmlElement = Nothing
         Try
-            component = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+            component = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
         Catch ex As Exception
             Debugger.Break()
         End Try
@@ -58,7 +58,7 @@ Friend Class clsMessages
     Public Function getComponents() As XmlNodeList
         Dim components As XmlNodeList = Nothing
         Try
-            components = m_xmEnglishLanguagelDocument.SelectNodes("Language/Components/Component")
+            components = m_xmlEnglishLanguageDocument.SelectNodes("Language/Components/Component")
         Catch ex As Exception
             Debugger.Break()
         End Try
@@ -77,7 +77,7 @@ Friend Class clsMessages
             If translated Then
                 component = CType(m_xmlTranslatedLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             Else
-                component = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+                component = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             End If
             If component Is Nothing Then
                 System.Diagnostics.Debugger.Break()
@@ -108,7 +108,7 @@ Friend Class clsMessages
             If Translated Then
                 component = CType(m_xmlTranslatedLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             Else
-                component = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+                component = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             End If
             If component Is Nothing Then
                 System.Diagnostics.Debugger.Break()
@@ -130,7 +130,7 @@ Friend Class clsMessages
             If Translated Then
                 component = CType(m_xmlTranslatedLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             Else
-                component = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+                component = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             End If
             If component Is Nothing Then
                 Debugger.Break()
@@ -152,7 +152,7 @@ Friend Class clsMessages
         Dim message As String = ""
         Dim SortedListItems As New SortedList
         Try
-            Dim component As XmlElement = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+            Dim component As XmlElement = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             If component Is Nothing Then
                 Debugger.Break()
                 Return SortedListItems
@@ -185,7 +185,7 @@ Friend Class clsMessages
             ' This is preset so that a missing component or resource returns e.g. "Common.Save not
             ' found" rather than an empty string.
             message = ControlName & "." & ID & " not found"
-            Dim component As XmlElement = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+            Dim component As XmlElement = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             If component Is Nothing Then
                 Return message
             End If
@@ -206,7 +206,7 @@ Friend Class clsMessages
         Dim message As String = ""
         Try
             message = ControlName & "." & ID & " not found"
-            Dim component As XmlElement = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+            Dim component As XmlElement = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             If component Is Nothing Then
                 Return message
             End If
@@ -242,7 +242,7 @@ Friend Class clsMessages
             If Translated Then
                 component = CType(m_xmlTranslatedLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             Else
-                component = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+                component = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             End If
             ' Returns Nothing when the component is absent, with no debugger break.
             If component Is Nothing Then Exit Function
@@ -261,7 +261,7 @@ Friend Class clsMessages
             If Translated Then
                 component = CType(m_xmlTranslatedLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             Else
-                component = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+                component = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             End If
             If component Is Nothing Then Exit Sub
 
@@ -281,7 +281,7 @@ Friend Class clsMessages
             If Translated Then
                 component = CType(m_xmlTranslatedLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             Else
-                component = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+                component = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             End If
             If component Is Nothing Then Exit Sub
 
@@ -301,7 +301,7 @@ Friend Class clsMessages
             If Translated Then
                 component = CType(m_xmlTranslatedLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             Else
-                component = CType(m_xmEnglishLanguagelDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
+                component = CType(m_xmlEnglishLanguageDocument.SelectSingleNode("Language/Components/Component[@ID=""" & ControlName & """]"), XmlElement)
             End If
             If component Is Nothing Then
                 Debugger.Break()
@@ -357,7 +357,7 @@ Friend Class clsMessages
             ' Reads the English base file from the add-in's config folder. A missing or
             ' unparseable file shows a message and returns False.
             If File.Exists(FileName) Then
-                m_xmEnglishLanguagelDocument.Load(FileName)
+                m_xmlEnglishLanguageDocument.Load(FileName)
             Else
                 MsgBox("Message text file '" & FileName & "' does not exist.", MsgBoxStyle.Critical)
                 Return False
