@@ -155,7 +155,7 @@ Partial Friend Class clsCodeProcessor
         ' Static locals keep their values between calls on this instance. Continuation and tag
         ' state therefore carry from one line to the next, and across files.
         Static iSavedContinuationColumn As Integer = 0
-        Static SaveIndentLeve As Integer = 0
+        Static iSavedIndentLevel As Integer = 0
         Static IsContinuedLine As Boolean
         Static IsInHTMLTag As Boolean
 
@@ -194,7 +194,7 @@ Partial Friend Class clsCodeProcessor
 
                 sText = sText.Trim
                 Dim leftSpace As Integer = iFirstNonSpace - iSavedContinuationColumn
-                If (m_RenderSourceCode.CurrentIndentLevel > SaveIndentLeve) Then
+                If (m_RenderSourceCode.CurrentIndentLevel > iSavedIndentLevel) Then
                     leftSpace = leftSpace - m_RenderSourceCode.IndentSize
                 End If
                 If leftSpace > 0 Then
@@ -211,7 +211,7 @@ Partial Friend Class clsCodeProcessor
                 ' The column and indent level are saved only on a line that is not a continuation,
                 ' so every line in a chain is measured against the first one.
                 iSavedContinuationColumn = iFirstNonSpace
-                SaveIndentLeve = m_RenderSourceCode.CurrentIndentLevel
+                iSavedIndentLevel = m_RenderSourceCode.CurrentIndentLevel
                 sText = sText.Trim
 
             End If
