@@ -379,7 +379,7 @@ Partial Friend Class clsCodeProcessor
         Dim strType As String
         Dim strValue As String
         Dim strSplit() As String
-        Dim objFoNotFoundException As FileNotFoundException
+        Dim objFileNotFoundException As FileNotFoundException
         Dim objOutput As clsIndexEntry
 
         Try
@@ -524,7 +524,7 @@ Partial Friend Class clsCodeProcessor
 
                     End If
 
-                Catch objFoNotFoundException
+                Catch objFileNotFoundException
                     '   Do nothing if there is no .VSNETCodePrint File
 
                 Catch ex
