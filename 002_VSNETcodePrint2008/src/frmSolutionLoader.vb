@@ -197,10 +197,10 @@ Public Class frmSolutionLoader
         Dim objClass As EnvDTE.CodeClass
         Dim objStruct As EnvDTE.CodeStruct
         Dim objInterface As EnvDTE.CodeInterface
-        Dim function1 As EnvDTE.CodeFunction
+        Dim objFunction As EnvDTE.CodeFunction
         Dim objParameter As EnvDTE.CodeParameter
         Dim strParameters As String
-        Dim Property1 As EnvDTE.CodeProperty
+        Dim objProperty As EnvDTE.CodeProperty
         Dim strParameters1 As String
 
         If thisCodeElement Is Nothing Then
@@ -334,27 +334,27 @@ Public Class frmSolutionLoader
                 Case vsCMElement.vsCMElementFunction
                     'Load functions
                     strParameters = ""
-                    function1 = thisCodeElement
+                    objFunction = thisCodeElement
                     ' Builds the text shown after the name. Example: parameters x and s whose
                     ' types read "Integer" and "String" give "x AS Integer, s AS String", and the
                     ' node reads "Print (x AS Integer, s AS String)". With no parameters it reads
                     ' "Print ()". Including the parameters keeps overloads apart in the tree.
-                    For Each objParameter In function1.Parameters
+                    For Each objParameter In objFunction.Parameters
                         If strParameters = "" Then
                             strParameters = objParameter.Name & " AS " & objParameter.Type.AsString
                         Else
                             strParameters = strParameters & ", " & objParameter.Name & " AS " & objParameter.Type.AsString
                         End If
                     Next
-                    objChildNode = parentNode.Nodes.Add(function1.Name & " (" & strParameters & ")")
-                    txtMessage.Text = " Loading " & function1.Name
+                    objChildNode = parentNode.Nodes.Add(objFunction.Name & " (" & strParameters & ")")
+                    txtMessage.Text = " Loading " & objFunction.Name
                     DoEvents()
                     With tagNode
-                        .Name = function1.Name
-                        .Kind = function1.Kind
-                        .KindName = function1.Kind.ToString
+                        .Name = objFunction.Name
+                        .Kind = objFunction.Kind
+                        .KindName = objFunction.Kind.ToString
                         .Parameters = strParameters
-                        .Item = function1
+                        .Item = objFunction
                         .SelectForTOC = True
                     End With
                     objChildNode.Tag = tagNode
@@ -363,19 +363,19 @@ Public Class frmSolutionLoader
                     Exit Sub
                 Case vsCMElement.vsCMElementProperty
                     'Load properties
-                    Property1 = thisCodeElement
+                    objProperty = thisCodeElement
                     ' A property node always reads "Name ()" and its tag gets no Parameters, so
                     ' overloaded properties show identical text.
                     strParameters1 = ""
-                    objChildNode = parentNode.Nodes.Add(Property1.Name & " (" & strParameters1 & ")")
-                    txtMessage.Text = " Loading " & Property1.Name
+                    objChildNode = parentNode.Nodes.Add(objProperty.Name & " (" & strParameters1 & ")")
+                    txtMessage.Text = " Loading " & objProperty.Name
 
                     DoEvents()
                     With tagNode
-                        .Name = Property1.Name
-                        .Kind = Property1.Kind
-                        .KindName = Property1.Kind.ToString
-                        .Item = Property1
+                        .Name = objProperty.Name
+                        .Kind = objProperty.Kind
+                        .KindName = objProperty.Kind.ToString
+                        .Item = objProperty
                         .SelectForTOC = True
                     End With
                     objChildNode.Tag = tagNode
