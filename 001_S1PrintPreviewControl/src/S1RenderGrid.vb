@@ -169,7 +169,7 @@ Public Class S1RenderGrid
         Dim ExitColumnLoop As Boolean
         Dim FLetter As Char
         Dim FLetters As String
-        Dim HLimit As Integer
+        Dim iColumn As Integer
         Dim CurrentColumnFormat As String
 
         ExitColumnLoop = False
@@ -185,14 +185,14 @@ Public Class S1RenderGrid
         ' this row group.
         Me.RowGroups(0, 1).Style.Parent = Me._headerStyle
         Me.RowGroups(0, 1).Style.AmbientParent = Me._headerStyle
-        For HLimit = 0 To aFormats.Length - 1
-            aFormat = aFormats(HLimit)
+        For iColumn = 0 To aFormats.Length - 1
+            aFormat = aFormats(iColumn)
 
             'By this point, everything is in place to begin processing
             'individual column styles.
             'Step 1. Redefine variables for more readable code.
 
-            aCol = Me.Cols(HLimit).Style
+            aCol = Me.Cols(iColumn).Style
             CurrentColumnFormat = CStr("")
             FLetters = aFormat
             aCol.TextAlignVert = C1.C1Preview.AlignVertEnum.Top
@@ -243,8 +243,8 @@ Public Class S1RenderGrid
             If Not CurrentColumnFormat.EndsWith("em") Then
                 CurrentColumnFormat &= "em"
             End If
-            Me.Cols(HLimit).Width = CType(CurrentColumnFormat, C1.C1Preview.Unit)
-        Next HLimit
+            Me.Cols(iColumn).Width = CType(CurrentColumnFormat, C1.C1Preview.Unit)
+        Next iColumn
     End Sub
 
     Public Sub ColumnHeadings(ByVal ParamArray args() As String)
