@@ -419,8 +419,8 @@ Public Class S1RenderSourceCode
         Try
             BasPrintPreviewMain.TraceLog.Write("S1RenderSourceCode", My.StringResolver.GetString(85301530), "")
 
-            Dim busedWidth As Double = 0
-            Dim busedTextWidth As Double = 0
+            Dim lineTextWidth As Double = 0
+            Dim indentPosition As Double = 0
             Dim currentText As String
             Dim w As Integer
             Dim p As ParagraphText
@@ -439,13 +439,13 @@ Public Class S1RenderSourceCode
             'Check to see if the text being appended
             'plus the rest of the line will fit.
             currentText = Me.m_CurrentTextParagraph.Text
-            busedTextWidth = Me.GetIndentPosition()
-            busedWidth = Me.CalcText(currentText & txtToRender, style)
+            indentPosition = Me.GetIndentPosition()
+            lineTextWidth = Me.CalcText(currentText & txtToRender, style)
             ' A line fits when indent position + width of the whole line text + one character
             ' width does not exceed AvailablePageWidth. For example, with 9360 available, an
             ' indent position of 1620 and a char width of 120, the combined text may be up to
             ' 7620 twips.
-            If busedTextWidth + busedWidth + Me._charWidth * 1# > Me.AvailablePageWidth Then
+            If indentPosition + lineTextWidth + Me._charWidth * 1# > Me.AvailablePageWidth Then
                 ' The marker goes into the last column of the overflowing row, before NewLine
                 ' closes that row.
                 Me.m_LineContinuationCell.RenderObject = Me.RenderLineContinuationMarker()
@@ -454,13 +454,13 @@ Public Class S1RenderSourceCode
                 ' the remaining width, or a single character, moves whole to the next row. For
                 ' example, with 7740 remaining, text wider than 2580 is split and narrower
                 ' text is moved.
-                If Me.CalcText(txtToRender, style) > (Me.AvailablePageWidth - busedTextWidth) / 3 And w > 1 Then
+                If Me.CalcText(txtToRender, style) > (Me.AvailablePageWidth - indentPosition) / 3 And w > 1 Then
                     ' Tries the longest prefix first and shrinks it one character at a time
                     ' until current text + prefix leaves strictly more than one character
                     ' width free.
                     While w > 0
-                        busedWidth = Me.CalcText(currentText & txtToRender.Substring(0, w), style)
-                        If busedTextWidth + busedWidth + Me._charWidth < Me.AvailablePageWidth Then
+                        lineTextWidth = Me.CalcText(currentText & txtToRender.Substring(0, w), style)
+                        If indentPosition + lineTextWidth + Me._charWidth < Me.AvailablePageWidth Then
                             p = New ParagraphText(txtToRender.Substring(0, w), style)
                             Me.m_CurrentTextParagraph.Content.Add(p)
                             Me.NewLine()
@@ -882,7 +882,7 @@ Public Class S1RenderSourceCode
     <Description("Create table to manage lines.")> _
     Private Function PrepareTextTable(Optional ByVal createcolumnHeader As Boolean = True) As RenderTable
         Dim sMethodName As String = ""
-        Dim t3 As RenderTable = New RenderTable()
+        Dim textTable As RenderTable = New RenderTable()
         Dim textColumnWidth As Integer
         Dim i As Integer
         Dim lastColumnWidth As Integer
@@ -909,7 +909,7 @@ Public Class S1RenderSourceCode
             If Me._OutputLineNumbers Then
                 Me.m_LineNumberColIdx = 0
                 Me._LineNumberColumnWidth = Me.CalcText(My.StringResolver.GetString(85301521), Me._LineNumberStyle) + 30
-                With t3.Cols.Item(Me.m_LineNumberColIdx)
+                With textTable.Cols.Item(Me.m_LineNumberColIdx)
                     .Width = New Unit(Me._LineNumberColumnWidth, UnitTypeEnum.Twip)
                     .SizingMode = TableSizingModeEnum.Fixed
                 End With
@@ -917,7 +917,7 @@ Public Class S1RenderSourceCode
             End If
 
             Me.m_OutlineMarkerColIdx = Me.m_LineNumberColIdx + 1
-            With t3.Cols.Item(Me.m_OutlineMarkerColIdx)
+            With textTable.Cols.Item(Me.m_OutlineMarkerColIdx)
                 .Width = New Unit(Me.OutlineLineNumberColumnWidth, UnitTypeEnum.Twip)
                 .SizingMode = TableSizingModeEnum.Fixed
             End With
@@ -927,7 +927,7 @@ Public Class S1RenderSourceCode
             If Not Me.ProcessingMarkupLanguage AndAlso Me._DrawConnectingLines Then
                 Me.m_ConnectingLineColIdx = Me.m_OutlineMarkerColIdx + 1
                 Me.m_ColIdxAfterLineNumber = Me.m_ConnectingLineColIdx + 1
-                With t3.Cols.Item(Me.m_ConnectingLineColIdx)
+                With textTable.Cols.Item(Me.m_ConnectingLineColIdx)
                     .Width = New Unit(Me.ConnectingLineColumnWidth, UnitTypeEnum.Twip)
                     .SizingMode = TableSizingModeEnum.Fixed
                 End With
@@ -960,7 +960,7 @@ Public Class S1RenderSourceCode
                 Me._currentLineNo = 0
             End If
 
-            With t3
+            With textTable
                 .Style.Spacing.Top = 0
                 .Style.Spacing.Bottom = 0
                 .Style.Padding.Top = 0
@@ -982,11 +982,11 @@ Public Class S1RenderSourceCode
             End With
             ' Read after the continuation column is set, so the count includes every column
             ' set above.
-            Me.TableColCount = t3.Cols.Count
+            Me.TableColCount = textTable.Cols.Count
         Catch ex As Exception
             ShowError(ex, sMethodName)
         End Try
-        Return t3
+        Return textTable
     End Function
 
     ''' <summary>
