@@ -868,8 +868,8 @@ Module Main
     Friend Function isASPxProjectItem(ByVal ProjectItem As ProjectItem) As Boolean
         Dim fASPxProjectItem As Boolean = False
 
-        If (ProjectItem.Kind = "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}" Or _
-           ProjectItem.Kind = "{66A2671F-8FB5-11D2-AA7E-00C04F688DDE}") AndAlso (ProjectItem.Name.ToLower.EndsWith(".aspx") Or ProjectItem.Name.ToLower.EndsWith(".asax") Or ProjectItem.Name.ToLower.EndsWith(".master") Or ProjectItem.Name.ToLower.EndsWith(".ascx")) Then
+        If (ProjectItem.Kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile Or _
+           ProjectItem.Kind = EnvDTE.Constants.vsProjectItemKindMisc) AndAlso (ProjectItem.Name.ToLower.EndsWith(".aspx") Or ProjectItem.Name.ToLower.EndsWith(".asax") Or ProjectItem.Name.ToLower.EndsWith(".master") Or ProjectItem.Name.ToLower.EndsWith(".ascx")) Then
             fASPxProjectItem = True
         End If
         Return fASPxProjectItem
@@ -878,7 +878,7 @@ Module Main
         Dim fXMLProjectItem As Boolean = False
         Dim tempFCM As FileCodeModel
         If ProjectItem IsNot Nothing Then
-            If ProjectItem.Kind = "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}" Then
+            If ProjectItem.Kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile Then
                 If ProjectItem.Name.ToLower.EndsWith(".xml") Then
                     fXMLProjectItem = True
                 ElseIf ProjectItem.Name.ToLower.EndsWith(".asax") Then
@@ -947,7 +947,7 @@ Module Main
     Friend Function isStyleSheetProjectItem(ByVal ProjectItem As ProjectItem) As Boolean
         Dim fStyleSheetProjectItem As Boolean = False
 
-        If ProjectItem.Kind = "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}" Then
+        If ProjectItem.Kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile Then
             If ProjectItem.Name.ToLower.LastIndexOf(".css") = (ProjectItem.Name.Length - 4) Then
                 fStyleSheetProjectItem = True
             End If
@@ -999,12 +999,12 @@ Module Main
         hasFileCodeModel = True
         Try
             Dim strFileExtension As String
-            If ProjectItem.Kind = "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}" Then
+            If ProjectItem.Kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile Then
                 strFileExtension = IO.Path.GetExtension(ProjectItem.FileNames(0))
                 Dim tempWin As Window
                 If Array.IndexOf(FileExtensions, strFileExtension.TrimStart("."c).ToLower) >= 0 Then
                     ' Open the file
-                    tempWin = ProjectItem.Open("{7651A701-06E5-11D1-8EBD-00A0C90F26EA}") ' vsext_vk_Primary. Id of Primary View key.
+                    tempWin = ProjectItem.Open("{7651A701-06E5-11D1-8EBD-00A0C90F26EA}") ' vsViewKindCode, the code view.
                 End If
 
             End If
@@ -1186,9 +1186,9 @@ Module Main
     Friend Function DecodeProjectItemKind(ByVal sProjectItemKind As String) As String
         ' Slightly different from above, some or all of these constants are not defined in the IDE
         Select Case sProjectItemKind
-            Case "{66A2671F-8FB5-11D2-AA7E-00C04F688DDE}" 'vsProjectItemKindMisc
+            Case EnvDTE.Constants.vsProjectItemKindMisc
                 Return "Misc"
-            Case "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}" ' vsProjectItemKindPhysicalFile
+            Case EnvDTE.Constants.vsProjectItemKindPhysicalFile
                 Return "PhysicalFile"
             Case "{6BB5F8EF-4483-11D3-8BCF-00C04F8EC28C}" ' vsProjectItemKindPhysicalFolder":
                 Return "PhysicalFolder"

@@ -153,7 +153,7 @@ Partial Friend Class clsCodeProcessor
                 ' An error here, such as an item with no file names, is ignored and the item is
                 ' processed without being opened.
                 Dim strExtension As String = System.IO.Path.GetExtension(ProjectItem.FileNames(0))
-                If ProjectItem.Kind = "{6BB5F8EE-4483-11D3-8BCF-00C04F8EC28C}" Then
+                If ProjectItem.Kind = EnvDTE.Constants.vsProjectItemKindPhysicalFile Then
                     If Array.IndexOf(FileExtensions, strExtension.TrimStart("."c).ToLower) >= 0 Then
                         aIn = ProjectItem.Open("{7651A701-06E5-11D1-8EBD-00A0C90F26EA}")
                     End If
@@ -321,7 +321,7 @@ Partial Friend Class clsCodeProcessor
                         If IsMacrosIDE() Then
                             ' The item is opened first so that ProjectItem.Document, read for the
                             ' outlines below, has an open document.
-                            g_CurrentProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+                            g_CurrentProjectItem.Open(EnvDTE.Constants.vsViewKindPrimary)
                         End If
 
                         ' EnvDTE collections are 1-based, and Count > 0 guarantees that Item(1)

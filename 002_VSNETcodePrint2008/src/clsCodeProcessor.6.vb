@@ -292,7 +292,7 @@ Partial Friend Class clsCodeProcessor
                 If ProjectItem.Document Is Nothing Then
                     ' Open the ProjectItem in the editor so that we can access the text document object for the ProjectItem
                     Try
-                        tmpWindow = ProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+                        tmpWindow = ProjectItem.Open(EnvDTE.Constants.vsViewKindPrimary)
                         ' Windows opened here are kept in m_WindowsOpenedByAddIn. If opening
                         ' fails, the error is ignored and output depends on whether a document is
                         ' available.

@@ -63,10 +63,9 @@ Partial Friend Class clsCodeProcessor
                 sCurrentFileName = ""
                 If ProjectItem.Document Is Nothing Then
                     Try
-                        ' The empty GUID is vsViewKindPrimary. The item is opened only to obtain
-                        ' its Document, and a failure is ignored because the Document test below
-                        ' then skips the item.
-                        Window = ProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+                        ' The item is opened only to obtain its Document, and a failure is ignored
+                        ' because the Document test below then skips the item.
+                        Window = ProjectItem.Open(EnvDTE.Constants.vsViewKindPrimary)
                     Catch ex As Exception
 
                     End Try

@@ -72,7 +72,7 @@ Partial Friend Class clsCodeProcessor
                 ' Items of this kind carry no code-model information, so the selection is not
                 ' rendered and True tells the caller to stop. This is the only path that returns
                 ' True; every other path, including a caught error, returns False.
-                If g_CurrentProjectItem.Kind = "{66A2671F-8FB5-11D2-AA7E-00C04F688DDE}" Then
+                If g_CurrentProjectItem.Kind = EnvDTE.Constants.vsProjectItemKindMisc Then
                     MsgBox("VSNETcodePrint does not handle Miscellaneous files as the IDE does not provide any information about the code elements inside the file." & ControlChars.CrLf & ControlChars.CrLf & _
                            "Add the file to the project using the following command before attempting to print, preview or export it: " & ControlChars.CrLf & ControlChars.CrLf & _
                            "Add -> Existing Item" & ControlChars.CrLf & ControlChars.CrLf, MsgBoxStyle.Information, Nothing)
