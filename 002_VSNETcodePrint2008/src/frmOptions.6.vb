@@ -292,10 +292,8 @@ Partial Public Class frmOptions
                             ' Namespace
                             inHeader = True
                             pendingKind = EnvDTE.vsCMElement.vsCMElementNamespace
-                            ' Dividers(3) is used for namespaces, Dividers(2) for classes and
-                            ' Dividers(1) for procedures. Any kind other than DIVIDER_LINE leaves
-                            ' DrawDivider unchanged.
-                            Select Case g_objOptions.Dividers(3).Kind
+                            ' Any kind other than DIVIDER_LINE leaves DrawDivider unchanged.
+                            Select Case g_objOptions.Dividers(enDividers.NAMESPACES).Kind
                                 Case enDividerKind.DIVIDER_LINE
                                     g_objCodeProcessor.DrawDivider = enDividers.NAMESPACES
                             End Select
@@ -307,7 +305,7 @@ Partial Public Class frmOptions
                             pendingKind = EnvDTE.vsCMElement.vsCMElementClass
 
                             'drawdivider
-                            Select Case g_objOptions.Dividers(2).Kind
+                            Select Case g_objOptions.Dividers(enDividers.CLASS_MODULES).Kind
                                 Case Is = enDividerKind.DIVIDER_LINE
                                     g_objCodeProcessor.DrawDivider = enDividers.CLASS_MODULES
                             End Select
@@ -323,7 +321,7 @@ Partial Public Class frmOptions
                             inHeader = True
                             pendingKind = EnvDTE.vsCMElement.vsCMElementFunction
 
-                            Select Case g_objOptions.Dividers(1).Kind
+                            Select Case g_objOptions.Dividers(enDividers.PROCEDURES).Kind
 
                                 Case Is = enDividerKind.DIVIDER_LINE
                                     g_objCodeProcessor.DrawDivider = enDividers.PROCEDURES
