@@ -166,17 +166,15 @@ Public Class S1RenderGrid
         Dim aFormat As String
         Dim aFormats() As String
         Dim aCol As C1.C1Preview.Style
-        Dim ExitColumnLoop As Boolean
         Dim FLetter As Char
         Dim FLetters As String
         Dim iColumn As Integer
         Dim CurrentColumnFormat As String
 
-        ExitColumnLoop = False
         ' Each entry mixes format letters with a width. For example, ">12" gives right alignment
         ' and a width of 12em, and "^8em" gives centre alignment and 8em.
         aFormats = ColumnFormat.Split(Me.m_columnSeparator)
-        CurrentColumnFormat = CStr("")
+        CurrentColumnFormat = ""
         ' Every call inserts a fresh row at index 0 and pushes existing rows down, so the header
         ' row is always row 0.
         Me.Rows.Insert(0, 1)
@@ -193,7 +191,7 @@ Public Class S1RenderGrid
             'Step 1. Redefine variables for more readable code.
 
             aCol = Me.Cols(iColumn).Style
-            CurrentColumnFormat = CStr("")
+            CurrentColumnFormat = ""
             FLetters = aFormat
             aCol.TextAlignVert = C1.C1Preview.AlignVertEnum.Top
 
@@ -232,7 +230,6 @@ Public Class S1RenderGrid
                         aCol.WordWrap = False
                     Case "!"c
                         'Do Not Autosize
-                        ExitColumnLoop = True
                     Case Else
                         ' Any character that is not a format letter becomes part of the width
                         ' text.

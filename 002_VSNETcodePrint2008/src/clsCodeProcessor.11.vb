@@ -75,10 +75,10 @@ Partial Friend Class clsCodeProcessor
             m_WindowsOpenedByAddIn.Clear()
 
             'Reset all the counters
-            m_ProgressCounterProjects = CLng(0)
-            m_ProgressCounterProjectItems = CLng(0)
-            m_ProgressCounterMembers = CLng(0)
-            m_ProgressCounterMemberLines = CLng(0)
+            m_ProgressCounterProjects = 0
+            m_ProgressCounterProjectItems = 0
+            m_ProgressCounterMembers = 0
+            m_ProgressCounterMemberLines = 0
             g_CancelledDueToUnregisteredVersion = False
 
             'Cancellation
@@ -880,7 +880,6 @@ Partial Friend Class clsCodeProcessor
                         Dim CodeElement As CodeElement = Nothing
                         Dim BehindCodeElement As CodeElement = Nothing
                         Dim tmpFunctionComments As String = ""
-                        Dim bInIpmortsDeclarations As Boolean = True
                         Dim strAllLines As String()
                         Dim i As Integer
 
@@ -1498,7 +1497,7 @@ Partial Friend Class clsCodeProcessor
                         '************************
                         'Resource 
                         '************************
-                        m_fProgress.StartProgress(enProgressMeter.pmFEEDBACK, CLng(0), "Generating table of contents")
+                        m_fProgress.StartProgress(enProgressMeter.pmFEEDBACK, 0, "Generating table of contents")
 
                         g_CurrentPrintingMode = enPrinting.PRINTING_TOC
 
@@ -1525,7 +1524,7 @@ Partial Friend Class clsCodeProcessor
                     (g_objOptions.General.PrintProcedureIndex <> enPrintProcedureIndex.pxa_NEVER) AndAlso _
                     (g_objOptions.General.PrintWhat <> enPrintWhat.pwProjectDetails) Then
 
-                    m_fProgress.StartProgress(enProgressMeter.pmFEEDBACK, CLng(0), "Generating Index")
+                    m_fProgress.StartProgress(enProgressMeter.pmFEEDBACK, 0, "Generating Index")
 
 
                     Dim enumIndex As System.Collections.IDictionaryEnumerator = m_IndexTable.GetEnumerator
@@ -1570,7 +1569,7 @@ Partial Friend Class clsCodeProcessor
 
                 Dim sw As Stopwatch = New Stopwatch
 
-                m_fProgress.StartProgress(enProgressMeter.pmFEEDBACK, CLng(0), "Rendering phase started")
+                m_fProgress.StartProgress(enProgressMeter.pmFEEDBACK, 0, "Rendering phase started")
 
                 ' Project and solution details render the whole document. For source output, only
                 ' the most recently created source-code renderer is asked to generate. When none

@@ -201,7 +201,6 @@ Public Class frmSolutionLoader
         Dim objParameter As EnvDTE.CodeParameter
         Dim strParameters As String
         Dim objProperty As EnvDTE.CodeProperty
-        Dim strParameters1 As String
 
         If thisCodeElement Is Nothing Then
             Exit Sub
@@ -366,8 +365,7 @@ Public Class frmSolutionLoader
                     objProperty = thisCodeElement
                     ' A property node always reads "Name ()" and its tag gets no Parameters, so
                     ' overloaded properties show identical text.
-                    strParameters1 = ""
-                    objChildNode = parentNode.Nodes.Add(objProperty.Name & " (" & strParameters1 & ")")
+                    objChildNode = parentNode.Nodes.Add(objProperty.Name & " ()")
                     txtMessage.Text = " Loading " & objProperty.Name
 
                     DoEvents()
