@@ -660,20 +660,17 @@ Module Main
         If pos > 0 Then
             Dim cc() As Char
             Dim parenlevel As Integer
-            Dim foundfirstorbitparen As Boolean
             Dim szBuffer As String
             Dim i, j As Integer
             cc = Source.ToCharArray()
             parenlevel = 0
             szBuffer = ""
-            foundfirstorbitparen = False
             For i = pos To 0 Step -1
                 Select Case cc(i)
                     Case ")"c
                         parenlevel += 1
                     Case "("c
                         parenlevel -= 1
-                        If parenlevel = 0 Then foundfirstorbitparen = True
                         If parenlevel = 0 Then
 
                             For j = (i - 1) To 0 Step -1

@@ -310,7 +310,6 @@ Partial Friend Class clsCodeProcessor
 
         Const THIS_FUNC As String = "OutputLineNumber"
 
-        Static sm_blnHeading As Boolean = False
         Dim ex As Exception
 
         Try

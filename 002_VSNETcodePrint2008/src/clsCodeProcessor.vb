@@ -32,7 +32,6 @@ Partial Friend Class clsCodeProcessor
 	Private m_IndexTable As SortedList
 
 	' Line number to account for the added script
-	Private m_LineCountAfterScript As Integer
 
 	Private m_LineNumberMargin As Integer
 	Private m_lMax As Integer

@@ -37,7 +37,6 @@ Public Class clsCoversheet
         Dim EnvStartPos As Integer
         Dim EnvVarTocheck As String = ""
         Dim EnvVarContent As String = ""
-        Dim EnvVarValue As String = ""
         Dim keepgoing As Boolean = True
 
         EnvStartPos = 0

@@ -316,12 +316,8 @@ Friend Class clsMessages
         Return resources
     End Function
     Friend Function LoadFormControls(ByVal Name As String, ByVal ctlLoad As Control, Optional ByVal Recursing As Boolean = False) As Boolean
-        Dim strMessage As String = ""
-        Dim strMsg2 As String = ""
-        Dim Cancel As Boolean = False
         Dim success As Boolean = True
         Dim strCaption As String = ""
-        Dim pre As String = ""
         Const Procedure As String = "LoadFormControls"
 
         Try

@@ -536,7 +536,6 @@ Public Class clsProjectDetails
             gridProperties = New S1RenderGrid(m_Canvas)
 
 
-            Dim FSTyle As System.Drawing.FontStyle
 
 
             Dim stlHeading As Style

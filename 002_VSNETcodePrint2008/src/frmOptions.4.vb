@@ -262,8 +262,6 @@ Partial Public Class frmOptions
         CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle))
 
         If r = vbYes Then
-            Dim assi As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo = _
-            New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(System.Reflection.Assembly.GetExecutingAssembly())
 
             Dim strDirectoryAndFileName As String
 

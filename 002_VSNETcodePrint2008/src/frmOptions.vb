@@ -53,7 +53,6 @@ Partial Public Class frmOptions
     ''' The field starts as Nothing, not an empty string. Member calls on it, such as Length or
     ''' Trim, throw until it has been assigned.
     ''' </summary>
-    Private m_LaclsFontName As String
     ''' <summary>
     ''' Both flags start as False, because Boolean fields take that default until code sets them.
     ''' </summary>
