@@ -342,7 +342,6 @@ Partial Friend Class clsCodeProcessor
                             SetStyle(enSTYLES.OUTLINES, inHeader, MemberKind)
                             ro = AppendText(tokenEntry.Value)
                         Case Main.TOKEN_KINDS.TOKEN_PREPROCESSOR_KEYWORD
-                            'remove preprocessor statements from code
                             'print the preprocessor characters
                             SetStyle(enSTYLES.PREPROCESSOR_KEYWORD, inHeader, MemberKind)
                             ro = AppendText(tokenEntry.Value)

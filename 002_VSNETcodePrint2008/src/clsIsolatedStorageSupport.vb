@@ -156,7 +156,7 @@ Public Class clsIsolatedStorageSupport
             ' FileMode.Create overwrites any earlier copy of this file in the store.
             Using isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(Path, FileMode.Create, FileAccess.Write, m_isf)
                 Main.g_objTrace.LogTrace(String.Format("Save file in IsoaltedStorage '{0}'", Name))
-                xmlDoc.Save(isFileStream)   ' Save data to IsolationStorage
+                xmlDoc.Save(isFileStream)   ' Save data to isolated storage
                 ' Close used objects
                 isFileStream.Close()
                 isFileStream.Dispose()
@@ -176,7 +176,7 @@ Public Class clsIsolatedStorageSupport
             ' FileMode.Create replaces the previous options file of the same name.
             Using isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(Path, FileMode.Create, FileAccess.Write, m_isf)
                 Main.g_objTrace.LogTrace(String.Format("Save XML file"))
-                xmlDoc.Save(isFileStream)   ' Save data to IsolationStorage
+                xmlDoc.Save(isFileStream)   ' Save data to isolated storage
                 ' Close used objects
                 isFileStream.Close()
                 isFileStream.Dispose()
@@ -195,7 +195,7 @@ Public Class clsIsolatedStorageSupport
             Main.g_objTrace.LogTrace(String.Format("Create isFileStream for file '{0}'", storageFileName))
             Using isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(storageFileName, FileMode.Open, FileAccess.Read, m_isf)
                 Main.g_objTrace.LogTrace(String.Format("Load xmlDocument with options"))
-                ReadOptions.Load(isFileStream)   ' Load data from IsolationStorage
+                ReadOptions.Load(isFileStream)   ' Load data from isolated storage
                 ' Close used objects
                 isFileStream.Close()
                 isFileStream.Dispose()

@@ -234,10 +234,6 @@ Friend Class clsLanguageSupport
     ''' </summary>
     ''' <param name="thisTable"></param>
     ''' <returns></returns>
-    ''' <history>
-    ''' TRT-20566     Problem loading language text.   m_cnn.Close is never called in LoadAllMessages which causes subcequent calls
-    '''               to fail. This also causes the next call to clear the language table.
-    ''' </history>
     Private Function LoadMessagesUsingTable(ByVal thisTable As System.Data.DataTable) As Boolean
         Const COMPONENT_METHOD As String = "LoadMessagesUsingTable" 'compnt & v_sMethodName
         Dim ID As String = ""

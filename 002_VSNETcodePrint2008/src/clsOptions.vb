@@ -523,7 +523,6 @@ Friend Class clsOptions
                 Dim sColorValue As String
                 sColorValue = CStr(LoadOption(Key & "/Line", "Color", "LightSeaGreen"))
 
-                'Bug 6944 
                 If Includes(sColorValue, ",") Then
                     ' the string value is in comma delimited (argb) form
                     Dim sa As String() = Split(sColorValue, ",", , CompareMethod.Text)
@@ -568,7 +567,7 @@ Friend Class clsOptions
                 SaveOption(Key, "Kind", .Dividers(CInt(DividerFor)).Kind)
                 Key &= "/Line"
 
-                ' Bug 6944  may be reading a value that is argb(255, Red, Green, Blue) as the state
+                ' It may be reading a value that is argb(255, Red, Green, Blue) as the state
                 ' for the divider line. This causes a clash with the toString() method
                 ' of the Color that returns argb(255, Red, Green, blue) and shows a text that
                 ' cannot be used to re-load as a Color. The values are therefore saved
@@ -1208,7 +1207,6 @@ Friend Class clsOptions
                         CShort(LoadOption(sKey, "Thickness", 1, -1, -1))
                     Dim sc As String = _
                         CStr(LoadOption(sKey, "Color", "LightSeaGreen", -1, -1))
-                    'Bug 6944
                     If Includes(sc, ",") Then
                         ' Three parts are taken as R,G,B. With four parts the first (alpha) is
                         ' skipped, so a reloaded color is always opaque. Each part must be 0 to
@@ -1337,7 +1335,7 @@ Friend Class clsOptions
                     Dim strSystemDefaultPrinterName As String = objPrinterDocument.PrinterSettings.PrinterName
                     Dim blnPrinterFound As Boolean = False
 
-                    ' Bugzilla 5046 - Check that the saved printer is still installed.
+                    ' Check that the saved printer is still installed.
                     ' If the printer is not installed the system default printer is used
 
                     For Each strPrinterName As String In System.Drawing.Printing.PrinterSettings.InstalledPrinters
@@ -1385,7 +1383,7 @@ Friend Class clsOptions
                     _BasicIndentStyle = EnvDTE.vsIndentStyle.vsIndentStyleDefault
                 Else
                     ' Load current IDE Options for indenting
-                    ' (Points to Bug 3202 were we do not override IDE settings with defaults
+                    ' (we do not override IDE settings with defaults
                     _CSharpTabSize = getTextEditorProperty("CSharp", "TabSize", CStr(2))
                     _CSharpIndentSize = getTextEditorProperty("CSharp", "IndentSize", CStr(2))
                     _CSharpIndentStyle = getTextEditorProperty("CSharp", "IndentStyle", CStr(EnvDTE.vsIndentStyle.vsIndentStyleSmart))

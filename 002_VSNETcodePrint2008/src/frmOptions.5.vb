@@ -472,7 +472,7 @@ Partial Public Class frmOptions
 			'STEP 2
 			Dim previousNode As TreeNode
 			previousNode = LastSelectedNode
-			'Get the root node of the previous tree and store it in RootNodeOfPreviousNode
+			'Walk previousNode up to the root node of the previous tree
 			Do 
 				If previousNode.Parent Is Nothing Then
 					'Keep the parent expanded if it was opened by this node
