@@ -2,7 +2,7 @@
 ' The host API surface that VSNETcodePrint2008 compiles against, declared as it is used.
 ' Deviation from the real PIAs, by design:
 '  * the DTE.Windows collection type is NOT named "Windows". A type EnvDTE.Windows breaks
-'    "Windows.Forms.*" at frmCustomSelection.vb:39,100 and clsCodeProcessor.11.vb:906.
+'    "Windows.Forms.*" in frmCustomSelection and clsCodeProcessor.OutputSourceCode.
 '  * Code* interfaces inherit CodeElement/CodeType, as in the real objects, which implement both.
 '  * vsIndentStyle.vsIndentStyleBlock is not in the real EnvDTE. The code uses it, and it must be 1.
 
@@ -21,7 +21,7 @@ Namespace Global.Extensibility
         ext_dm_UISetupComplete = 2
         ext_dm_SolutionClosed = 3
     End Enum
-    Public Interface IDTExtensibility2   ' implemented by Connect (Connect.vb:10)
+    Public Interface IDTExtensibility2   ' implemented by Connect
         Sub OnConnection(ByVal Application As Object, ByVal ConnectMode As ext_ConnectMode, ByVal AddInInst As Object, ByRef custom As System.Array)
         Sub OnDisconnection(ByVal RemoveMode As ext_DisconnectMode, ByRef custom As System.Array)
         Sub OnAddInsUpdate(ByRef custom As System.Array)
@@ -88,7 +88,7 @@ Namespace Global.EnvDTE
     Public Enum vsIndentStyle   ' must equal Main.enIndentStyle NONE/BLOCK/SMART = 0/1/2
         vsIndentStyleNone = 0
         vsIndentStyleDefault = 1
-        vsIndentStyleBlock = 1      ' NOT in real EnvDTE; used by frmOptions.4.vb:498 etc.
+        vsIndentStyleBlock = 1      ' NOT in real EnvDTE; used by frmOptions.IndentStyleChanged etc.
         vsIndentStyleSmart = 2
     End Enum
     Public Enum vsSaveChanges
@@ -122,7 +122,7 @@ Namespace Global.EnvDTE
         Public Const vsViewKindPrimary As String = "{00000000-0000-0000-0000-000000000000}"
     End Class
 
-    Public Interface IDTCommandTarget   ' implemented by Connect (Connect.vb:11)
+    Public Interface IDTCommandTarget   ' implemented by Connect
         Sub QueryStatus(ByVal CmdName As String, ByVal NeededText As vsCommandStatusTextWanted, ByRef StatusOption As vsCommandStatus, ByRef CommandText As Object)
         Sub Exec(ByVal CmdName As String, ByVal ExecuteOption As vsCommandExecOption, ByRef VariantIn As Object, ByRef VariantOut As Object, ByRef Handled As Boolean)
     End Interface
@@ -310,7 +310,7 @@ Namespace Global.EnvDTE
     Public Interface UIHierarchyItems             ' dead code only
         Inherits System.Collections.IEnumerable
     End Interface
-    Public Interface OutputWindow                 ' dead code only (clsCodeProcessor.10.vb:541-554)
+    Public Interface OutputWindow                 ' dead code only (clsCodeProcessor.GetOutputWindowPane)
         ReadOnly Property OutputWindowPanes As OutputWindowPanes
     End Interface
     Public Interface OutputWindowPanes            ' dead code only
@@ -361,7 +361,7 @@ Namespace Global.VSLangProj
     Public Interface VSProject
         ReadOnly Property References As References
     End Interface
-    Public Interface VSProjectItem                ' declared local only (clsCodeProcessor.5.vb:365)
+    Public Interface VSProjectItem                ' declared local only (clsCodeProcessor.getCurrentProject)
     End Interface
     Public Interface References
         Inherits System.Collections.IEnumerable     ' yields Reference
@@ -407,7 +407,7 @@ Namespace Global.Microsoft.VisualStudio.CommandBars
     End Enum
     Public Interface CommandBars
         Inherits System.Collections.IEnumerable     ' yields CommandBar
-        ' Without this default member, cmdBarObj("MenuBar") (Connect.vb:1105) still compiles
+        ' Without this default member, cmdBarObj("MenuBar") (Connect.EnableMenu) still compiles
         ' (late-bound). The runtime class must then have a Default Item anyway.
         Default ReadOnly Property Item(ByVal Index As Object) As CommandBar
         Function Add(Optional ByVal Name As Object = Nothing, Optional ByVal Position As Object = Nothing, Optional ByVal MenuBar As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBar
@@ -448,7 +448,7 @@ Namespace Global.Microsoft.VisualStudio.CommandBars
     End Interface
     Public Interface CommandBarComboBox
         Inherits CommandBarControl
-        Event Change(ByVal Ctrl As CommandBarComboBox)   ' handled: Connect.vb:1439
+        Event Change(ByVal Ctrl As CommandBarComboBox)   ' handled: Connect.oPrintWhat_Change
         Property Style As MsoComboStyle
         Sub AddItem(ByVal Text As String, Optional ByVal Index As Object = Nothing)
         Property TooltipText As String

@@ -1,4 +1,4 @@
-' Tokenizer for HTML, ASPX and XML lines, as OutputHTML (clsCodeProcessor.9.vb) consumes it.
+' Tokenizer for HTML, ASPX and XML lines, as clsCodeProcessor.OutputHTML consumes it.
 ' OutputHTML puts one space between two tokens unless one of them is a "tight" kind (brackets,
 ' TAGCLOSE, TAGCOMMENT, TAGENDOPEN), so Add turns the source whitespace into TAGTEXT tokens or
 ' empty TAGENDOPEN tokens that make the rendered line equal to the source line.
