@@ -157,9 +157,6 @@ Public Class clsIsolatedStorageSupport
             Using isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(Path, FileMode.Create, FileAccess.Write, m_isf)
                 Main.g_objTrace.LogTrace(String.Format("Save file in IsoaltedStorage '{0}'", Name))
                 xmlDoc.Save(isFileStream)   ' Save data to isolated storage
-                ' Close used objects
-                isFileStream.Close()
-                isFileStream.Dispose()
             End Using
 
         Catch ex As Exception
@@ -177,9 +174,6 @@ Public Class clsIsolatedStorageSupport
             Using isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(Path, FileMode.Create, FileAccess.Write, m_isf)
                 Main.g_objTrace.LogTrace(String.Format("Save XML file"))
                 xmlDoc.Save(isFileStream)   ' Save data to isolated storage
-                ' Close used objects
-                isFileStream.Close()
-                isFileStream.Dispose()
             End Using
         Catch ex As Exception
             Main.ShowError(ex, strErr)
@@ -196,9 +190,6 @@ Public Class clsIsolatedStorageSupport
             Using isFileStream As IsolatedStorageFileStream = New IsolatedStorageFileStream(storageFileName, FileMode.Open, FileAccess.Read, m_isf)
                 Main.g_objTrace.LogTrace(String.Format("Load xmlDocument with options"))
                 ReadOptions.Load(isFileStream)   ' Load data from isolated storage
-                ' Close used objects
-                isFileStream.Close()
-                isFileStream.Dispose()
             End Using
         Catch ex As Exception
             Main.ShowError(ex, strErr)
