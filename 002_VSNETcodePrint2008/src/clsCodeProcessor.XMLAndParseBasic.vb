@@ -169,7 +169,6 @@ Partial Friend Class clsCodeProcessor
             Dim iKeywordIndex As Integer
             Dim sToken1 As Main.TokenEntry
             Dim sToken2 As Main.TokenEntry
-            Dim bEscapeBackSlash As Boolean
 
             g_objTrace.SetContext(COMPONENT_NAME, "ParseStatementBasic", "")
             sText = ""
@@ -444,28 +443,16 @@ Partial Friend Class clsCodeProcessor
                         ' closes the token, and the second quote starts a new string token, so
                         ' "a""b" gives "a" and "b". An unterminated string stops at the end of the
                         ' line.
-                        bEscapeBackSlash = False
                         Do
                             Ch = GetNextChar(sText)
                             Select Case Ch
                                 Case Chr(34)
                                     tokenVal.Append(Ch)
-                                    If Not bEscapeBackSlash Then
-                                        ' we are not dealing with an embedded quote.
-                                        Ch = GetNextChar(sText)
-                                        Exit Do
-                                    Else
-                                        ' we have an escaped quote 
-                                        ' in our string, continue the string search
-                                        bEscapeBackSlash = False
-                                    End If
-                                Case "\"
-                                    bEscapeBackSlash = False
-                                    tokenVal.Append(Ch)
+                                    Ch = GetNextChar(sText)
+                                    Exit Do
                                 Case vbCr
                                     Exit Do
                                 Case Else
-                                    bEscapeBackSlash = False
                                     tokenVal.Append(Ch)
                             End Select
                         Loop
