@@ -97,11 +97,6 @@ Partial Friend Class clsCodeProcessor
                         objEndPoint.StartOfDocument()
                         objStartPoint.EndOfDocument()
                         sSourceCode = objEndPoint.GetLines(1, objStartPoint.Line + 1)
-
-                        ' Line ends are reduced to a bare CR so the split below gives one entry
-                        ' per line. With CRLF kept, every entry after the first would start with a
-                        ' stray LF.
-                        sSourceCode = sSourceCode.Replace(vbCrLf, vbCr)
                     Catch
                         ' Reached when the text cannot be read through the automation model, so
                         ' the file on disk is read instead. A failure here goes to the outer
@@ -110,11 +105,14 @@ Partial Friend Class clsCodeProcessor
                         sr = System.IO.File.OpenText(sFullFileName)
 
                         sSourceCode = sr.ReadToEnd()
-                        sSourceCode = sSourceCode.Replace(vbCrLf, vbCr)
                         sr.Close()
 
                     End Try
 
+                    ' Line ends are reduced to a bare CR so the split below gives one entry
+                    ' per line. With CRLF kept, every entry after the first would start with a
+                    ' stray LF.
+                    sSourceCode = sSourceCode.Replace(vbCrLf, vbCr)
 
                     ' An empty file still gives one empty entry, so one line is output.
                     arSourceCode = sSourceCode.Split(vbCr)
