@@ -763,8 +763,8 @@ Partial Friend Class clsCodeProcessor
             ' A line counts as blank when nothing is left after trimming leading spaces and tabs.
             ' Blank lines are collected too, so a gap between the comment block and the member,
             ' and blank lines above the block, end up in the result. The loop stops at the first
-            ' non-blank line the pattern does not match, or at the top of the file. Because Or evaluates both sides, the
-            ' regex also runs on blank lines.
+            ' non-blank line the pattern does not match, or at the top of the file. Because Or
+            ' evaluates both sides, the regex also runs on blank lines.
             Do While strLine.TrimStart(New Char() {" ", Chr(9)}).Length = 0 Or CommentRegEx.Match(strLine).Success
                 If bFirstLine Then
                     ' Lines are read bottom-up and each is inserted at the front, so the result
