@@ -5,9 +5,11 @@ Public Class OptionsTests
     <Fact>
     Public Sub OkSavesOptionsThatHoldAfterTheAddinIsLoadedAgain()
         Dim boxes = {"chkPrintTOC", "chkPrintConnections", "chkPrintLineNumbers"}
-        Dim shown As Boolean() = Nothing
+        Dim shown As Boolean() = Nothing, spacing As Boolean
         Session.RunKeepingOptions(
             Sub(s)
+                ' Line spacing has no control that writes it: it is set in the file.
+                Reconnect(s, Sub(x) DirectCast(x.SelectSingleNode("Options/Printer"), Xml.XmlElement).SetAttribute("LineSpacing", "150"))
                 Options(s, Sub(f)
                                Page(f, "Connecting Lines") : Ctl(Of CheckBox)(f, "chkPrintConnections").Checked = False
                                Page(f, "Line Numbers") : Ctl(Of CheckBox)(f, "chkPrintLineNumbers").Checked = False
@@ -16,18 +18,24 @@ Public Class OptionsTests
                                ' The one printer here lists its paper sizes.
                                Dim papers = Ctl(Of ComboBox)(f, "cmbPaperSizes")
                                papers.SelectedItem = papers.Items.Cast(Of Object).First(Function(p) p.ToString() = "US Letter")
+                               Page(f, "Exclude Folders and Files") : Ctl(Of TextBox)(f, "txtExcludeFiles").Text = "*.css" & vbCrLf & "*.aspx"
                            End Sub)
                 Dim saved = Session.OptionsFile()
                 Assert.Equal("1", saved.SelectSingleNode("Options/Printer/@PaperSize").Value)
+                Assert.Equal("*.css;*.aspx", saved.SelectSingleNode("Options/General/@ExcludeFiles").Value)
                 Assert.Equal("0", saved.SelectSingleNode("Options/General/@PrintTOC").Value)
                 Assert.Equal("0", saved.SelectSingleNode("Options/General/@PrintConnections").Value)
                 Assert.Equal("0", saved.SelectSingleNode("Options/LineNumbers/@Print").Value)
                 Assert.Equal("14", saved.SelectSingleNode("Options/Fonts/Font[@Name='Text']/@FontSize").Value)
                 Reconnect(s)
-                Options(s, Sub(f) shown = boxes.Select(Function(n) Ctl(Of CheckBox)(f, n).Checked).ToArray())
+                Options(s, Sub(f)
+                               shown = boxes.Select(Function(n) Ctl(Of CheckBox)(f, n).Checked).ToArray()
+                               spacing = Ctl(Of RadioButton)(f, "optLineSpacing1Point5").Checked
+                           End Sub)
                 Assert.DoesNotContain(s.Dialogs, Function(d) d.StartsWith("frmError"))
             End Sub)
         Assert.Equal({False, False, False}, shown)
+        Assert.True(spacing)
     End Sub
 
     <Fact>
@@ -121,9 +129,14 @@ Public Class OptionsTests
 
     ' ---- helpers ----
 
-    ''' <summary>Unloads the add-in and loads it again in the same host.</summary>
-    Private Shared Sub Reconnect(s As Session)
+    ''' <summary>Unloads the add-in and loads it again in the same host; Change edits the options file in between.</summary>
+    Private Shared Sub Reconnect(s As Session, Optional change As Action(Of Xml.XmlDocument) = Nothing)
         VSHost.Start.Disconnect(s.Dte)
+        If change IsNot Nothing Then
+            Dim file = Session.OptionsFile()
+            change(file)
+            Session.OptionsFile(file)
+        End If
         VSHost.Start.Connect(s.Dte, New VSNETcodePrint2008.Connect())
     End Sub
 

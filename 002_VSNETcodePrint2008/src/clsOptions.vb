@@ -327,7 +327,7 @@ Friend Class clsOptions
                 SaveOption(szKey, "OutputCodeInClosedOutlines", .General.OutputCodeInClosedOutlines)
 
                 Dim s As String = .General.ExcludeFiles.Replace(vbCr, ";").Replace(vbLf, "")
-                SaveOption(szKey, "ExcludeFiles", .General.ExcludeFiles)
+                SaveOption(szKey, "ExcludeFiles", s)
             End With
 
             ''
@@ -1356,6 +1356,9 @@ Friend Class clsOptions
                     .Printer.PaperSize = CType( _
                         LoadOption(sKey, "PaperSize", _
                                    Printing.PaperKind.A3, 0, 255), Printing.PaperKind)
+                    .Printer.LineSpacing = CInt(LoadOption(sKey, "LineSpacing", 100))
+                    .Printer.PrintQuality = CType(LoadOption(sKey, "PrintQuality", Printing.PrinterResolutionKind.Medium), Printing.PrinterResolutionKind)
+                    .Printer.ScaleOutput = CShort(LoadOption(sKey, "ScaleOutput", 100))
                 End With
 
 
