@@ -17,10 +17,14 @@ Public Class ElementTests
         Shows(Preview("CurrentModule", "ShapesVB/ShapeTools.vb:10"), {"Dim total As Double = 0", "Public Function CountOf(", "End Module"}, {"Imports", "' Helpers"})
     End Sub
 
+    ''' <summary>Also: a C# string holding an apostrophe ends at its own quote, so the code after it is not coloured as a string.</summary>
     <Fact>
     Public Sub PreviewCurrentProcedure()
         Shows(Preview("CurrentProcedure", "ShapesVB/Shapes.vb:43"), {"m_Radius = Math.Max(0, value)", "End Property"}, {"' The radius", "Public Sub New", "Kind()"})
         Shows(Preview("CurrentProcedure", "InventoryCS/Inventory.cs:43"), {"get { return quantity; }"}, {"// How many", "public void Add"})
+        Dim drawn As IEnumerable(Of (Text As String, X As Double, Color As Color)) = Nothing
+        Preview("CurrentProcedure", "InventoryCS/Inventory.Labels.cs:8", Sub() drawn = Runs().ToList())
+        Assert.NotEqual(drawn.First(Function(r) r.Text.StartsWith("""Product")).Color.ToArgb(), drawn.First(Function(r) r.Text.Contains("product.Code")).Color.ToArgb())
     End Sub
 
     ''' <summary>Also: VB comments keep the comment colour, the selected function's body is indented under it as

@@ -426,8 +426,8 @@ Partial Friend Class clsCodeProcessor
 
                         blnEscaped = False
 
-                        ' Either quote character closes the string unless a backslash escapes it.
-                        ' So in "it's", the apostrophe ends the token. A second backslash cancels
+                        ' The opening quote character closes the string unless a backslash escapes
+                        ' it, so an apostrophe inside "it's" stays in the token. A second backslash cancels
                         ' the first, so in "a\\" the next quote closes the string. An unclosed
                         ' string stops at CR without consuming it, and the main loop then emits
                         ' the end-of-line token.
@@ -438,7 +438,7 @@ Partial Friend Class clsCodeProcessor
                                     strBuffer.Append(strChar)
                                     If blnEscaped Then
                                         blnEscaped = False
-                                    Else
+                                    ElseIf strChar = strBuffer.ToString(0, 1) Then
                                         strChar = GetNextChar(strCode)
                                         Exit Do
                                     End If

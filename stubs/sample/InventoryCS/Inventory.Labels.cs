@@ -5,7 +5,7 @@ namespace InventoryCS
     {
         public static string For(Product product)
         {
-            return product.Code + " (" + product.Category + ")";
+            return "Product '" + product.Code + "' (" + product.Category + ")";
         }
     }
 }
