@@ -359,7 +359,7 @@ Partial Public Class frmOptions
                             ElseIf Lang = enSupportedLanguages.JSHARP Then
                                 g_objCodeProcessor.OutputStatementSharp(enSupportedLanguages.JSHARP, Index, CodeFragment, method, CodeFragment, inHeader, inAttribute, False, False)
                                 g_objCodeProcessor.DrawDivider = enDividers.MIN
-                                s.IndentSize = g_objOptions.CSharpIndentSize
+                                s.IndentSize = g_objOptions.JSharpIndentSize
                                 inHeader = False
 
                             ElseIf Lang = enSupportedLanguages.HTML Then
