@@ -782,7 +782,8 @@ Module Main
         Next
     End Function
     Friend Function isCSharpProcedureDeclarationEnd(ByVal Source As String) As Boolean
-        Dim pattern As String = "(?im)^\s*(End Sub|End Function|End Property)\w*"
+        ' returns true for a line that starts with a closing brace, as the end of a C# procedure does
+        Dim pattern As String = "(?im)^\s*(\})"
         Dim matches As MatchCollection = Regex.Matches(Source, pattern, RegexOptions.IgnoreCase)
         For Each match As Match In matches
             If match.Groups.Count > 1 Then
